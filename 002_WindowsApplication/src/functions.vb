@@ -5,52 +5,10 @@ Imports System.Xml
 Imports System.Text.RegularExpressions
 Imports System.Security.Cryptography
 
-Public Class functions
+Partial Public Class functions
 
 
     Public Shared AuthCode As String
-
-    ''' <summary>
-    ''' Never throws. On any exception it returns "An error occurred: " plus the message, and a
-    ''' non-OK status gives "", so callers must inspect the text.
-    ''' </summary>
-    Public Shared Function WRequest(ByVal URL As String, ByVal method As String, ByVal POSTdata As String) As String
-        Dim responseData As String = ""
-        Dim hwrequest As HttpWebRequest
-        Dim hwresponse As HttpWebResponse
-        Try
-            hwrequest = System.Net.WebRequest.Create(URL)
-            hwrequest.Accept = "*/*"
-            hwrequest.AllowAutoRedirect = True
-            hwrequest.UserAgent = "http_requester/0.1"
-            hwrequest.Timeout = 60000
-            hwrequest.Method = method
-            ' Sent on every request, including the login itself, when AuthCode is still Nothing.
-            hwrequest.Headers.Add("Authorization:GoogleLogin auth=" & functions.AuthCode)
-            If hwrequest.Method = "POST" Then
-                hwrequest.ContentType = "application/x-www-form-urlencoded"
-                Dim asciiEncoder As New ASCIIEncoding() 'Use UTF8Encoding for XML requests
-                ' ASCII bytes only, so POSTdata must already be URL-encoded.
-                Dim postByteArray() As Byte = asciiEncoder.GetBytes(POSTdata)
-                ' This must be set before the request stream is opened and must match the bytes
-                ' written.
-                hwrequest.ContentLength = postByteArray.Length
-                Dim postStream As Stream = hwrequest.GetRequestStream()
-                postStream.Write(postByteArray, 0, postByteArray.Length)
-                postStream.Close()
-            End If
-            hwresponse = CType(hwrequest.GetResponse(), HttpWebResponse)
-            If hwresponse.StatusCode = HttpStatusCode.OK Then
-                Dim sr As StreamReader = New StreamReader(hwresponse.GetResponseStream())
-                responseData = sr.ReadToEnd()
-            End If
-            hwresponse.Close()
-        Catch e As Exception
-            responseData = "An error occurred: " & e.Message
-        End Try
-        Return responseData
-    End Function
-
 
     Public Shared Function DoLogin(ByVal mail As String, ByVal password As String) As String
         Dim login_URL As String = "https://www.google.com/accounts/ClientLogin"

@@ -1,4 +1,4 @@
-Namespace WindowsApplication
+Namespace Global.WindowsApplication
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class Reader
     Inherits System.Windows.Forms.Form

@@ -1,7 +1,7 @@
 Imports System.Xml
 Imports System.Web
 
-Namespace WindowsApplication
+Namespace Global.WindowsApplication
 Public Class Reader
     Public Structure FeedsGroups ' contains feed group list
         Dim id_group As String
@@ -75,6 +75,7 @@ Public Class Reader
         Dim group_name As String
     End Structure
     Public firstLoad As String
+    Public Shared Token As String
     Public userID As String
     Public serverURL As String
     Public url_navigation As String
@@ -114,15 +115,15 @@ Public Class Reader
             readerinfoNode = readerinfo.SelectSingleNode("/user/language")
             If readerinfoNode IsNot Nothing Then
                 language_form = readerinfoNode.FirstChild.InnerText
-                Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(language_form)
+                Threading.Thread.CurrentThread.CurrentUICulture = New System.Globalization.CultureInfo(language_form)
             Else
-                language_form = Globalization.CultureInfo.CurrentCulture.ToString
-                Threading.Thread.CurrentThread.CurrentUICulture = Globalization.CultureInfo.CurrentCulture
+                language_form = System.Globalization.CultureInfo.CurrentCulture.ToString
+                Threading.Thread.CurrentThread.CurrentUICulture = System.Globalization.CultureInfo.CurrentCulture
             End If
         Else
             ' set to current culture
-            language_form = Globalization.CultureInfo.CurrentCulture.ToString
-            Threading.Thread.CurrentThread.CurrentUICulture = Globalization.CultureInfo.CurrentCulture
+            language_form = System.Globalization.CultureInfo.CurrentCulture.ToString
+            Threading.Thread.CurrentThread.CurrentUICulture = System.Globalization.CultureInfo.CurrentCulture
         End If
         InitializeComponent()
     End Sub

@@ -2,8 +2,8 @@ Imports System.Xml
 Imports System.Text.RegularExpressions
 Imports System.Security.Cryptography
 
-Namespace WindowsApplication
-Public Class functions
+Namespace Global.WindowsApplication
+Partial Public Class functions
 
     Public Shared APIKey As String
 

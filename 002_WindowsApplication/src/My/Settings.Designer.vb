@@ -43,6 +43,30 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("0, 0")> _
+        Public Property MainFormLocation() As Global.System.Drawing.Point
+            Get
+                Return CType(Me("MainFormLocation"), Global.System.Drawing.Point)
+            End Get
+            Set(value As Global.System.Drawing.Point)
+                Me("MainFormLocation") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("0, 0")> _
+        Public Property Size() As Global.System.Drawing.Size
+            Get
+                Return CType(Me("Size"), Global.System.Drawing.Size)
+            End Get
+            Set(value As Global.System.Drawing.Size)
+                Me("Size") = value
+            End Set
+        End Property
     End Class
 End Namespace
 
