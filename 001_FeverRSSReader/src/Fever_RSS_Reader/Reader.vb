@@ -1331,6 +1331,7 @@ Public Class Reader
         LabelEtat.Text = "Chargement de la page..."
 
         Dim jsonarray As JArray
+        requestparam = functions.WRequest(My.Settings.ReadabilityURL, "GET", "url=" & System.Net.WebUtility.UrlEncode(WebKitBrowser.AccessibleDescription) & "&token=" & readabilitytoken)
         Try
             jsondata = "[" & requestparam & "]"
             jsonarray = JArray.Parse(jsondata)

@@ -1809,7 +1809,7 @@ Public Class Reader
         Dim instapaper_date As String
         Dim instapaper_title As String
         Dim cntitems As Integer
-        reply = functions.WRequest("https://readability.com/api/content/v1/parser", "GET", "url=" & HttpUtility.UrlEncode(WebBrowser.AccessibleDescription) & "&token=" & My.Resources.readabilty_token)
+        reply = functions.WRequest(My.Settings.ReadabilityURL, "GET", "url=" & HttpUtility.UrlEncode(WebBrowser.AccessibleDescription) & "&token=" & My.Resources.readabilty_token)
         Try
             ' Here we decode the json answer into a Dictionary
             Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
@@ -1874,7 +1874,7 @@ Public Class Reader
         'Get readable item with readablity lib
         Dim reply As String
         Dim instapaper_content As String
-        reply = functions.WRequest("https://readability.com/api/content/v1/parser", "GET", "url=" & HttpUtility.UrlEncode(WebBrowser.AccessibleDescription) & "&token=" & My.Resources.readabilty_token)
+        reply = functions.WRequest(My.Settings.ReadabilityURL, "GET", "url=" & HttpUtility.UrlEncode(WebBrowser.AccessibleDescription) & "&token=" & My.Resources.readabilty_token)
         Try
             ' Here we decode the json answer into a Dictionary
             Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()

@@ -67,6 +67,15 @@ Namespace My
                 Me("Size") = value
             End Set
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://readability.com/api/content/v1/parser")>  _
+        Public ReadOnly Property ReadabilityURL() As String
+            Get
+                Return CType(Me("ReadabilityURL"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 

@@ -1,0 +1,59 @@
+' The rules WindowsApplication rests on, through WindowsApplication.functions against the stand-in server.
+Imports WindowsApplication
+
+Public Class WindowsApplicationFunctionsTests
+    Private Shared ReadOnly UserFile As String = Environ("AppData") & "\WindowsApplication\reader-user.txt"
+
+    <Fact>
+    Public Sub DoLoginAnswers403KOOrTheKeyAndWritesTheEncryptedUserFile()
+        Dim server = StartServer()
+        Try
+            Assert.Equal("403", functions.DoLogin(server.BaseUrl, Mail, "wrong"))
+            Assert.Equal("KO", functions.DoLogin("http://127.0.0.1:1", Mail, Password))
+            Assert.False(IO.File.Exists(UserFile))
+            Assert.Equal(ApiKey(), functions.DoLogin(server.BaseUrl, Mail, Password))
+            Dim user As New Xml.XmlDocument()
+            user.LoadXml(functions.Decrypt(IO.File.ReadAllText(UserFile)))
+            Assert.Equal(server.BaseUrl, user.SelectSingleNode("/user/server").InnerText)
+            Assert.Equal(Password, user.SelectSingleNode("/user/password").InnerText)
+        Finally
+            server.Stop()
+            IO.File.Delete(UserFile)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GetFeedXMLFetchesMoreThan50Ids()
+        Dim server = StartServer()
+        Try
+            With WindowsApplication.My.MyProject.Forms.Reader
+                .serverURL = server.BaseUrl
+                .ArrFeedsGroup = New Reader.FeedsGroups() {New Reader.FeedsGroups With {.id = "1", .name = "Le Quotidien", .id_group = "1"}}
+                .ArrSubscriptionsGroup = New Reader.SubscriptionsGroups() {New Reader.SubscriptionsGroups With {.id = "1", .name = "Actualités"}}
+            End With
+            functions.APIKey = ApiKey()
+            Dim items = functions.GetFeedXML(String.Join(",", Enumerable.Range(1, 60)), "unread").SelectNodes("/response/items/item")
+            Assert.Equal(60, items.Count)
+            Assert.Equal("Actualités", items.Cast(Of Xml.XmlNode)().First(Function(i) i.SelectSingleNode("id").InnerText = "30").SelectSingleNode("group_name").InnerText)
+        Finally
+            server.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ChangeItemStateChangesTheServerStateAndAnswersOK()
+        Dim server = StartServer()
+        Try
+            WindowsApplication.My.MyProject.Forms.Reader.serverURL = server.BaseUrl
+            functions.APIKey = ApiKey()
+            Assert.Equal("OK", functions.ChangeItemState("58", "read"))
+            Assert.DoesNotContain("58", UnreadIds(server))
+            Assert.Equal("OK", functions.ChangeItemState("58", "unread"))
+            Assert.Contains("58", UnreadIds(server))
+            functions.APIKey = "wrong"
+            Assert.Equal("KO", functions.ChangeItemState("58", "saved"))
+        Finally
+            server.Stop()
+        End Try
+    End Sub
+End Class
