@@ -126,7 +126,7 @@ Public Class Server
             Dim item As XElement = Items().FirstOrDefault(Function(i) i.@id = path.Substring(9))
             If item Is Nothing Then status = 404 : Return "No such article."
             type = "text/html"
-            Return "<html><head><title>" & WebUtility.HtmlEncode(item.@title) & "</title><meta name=""date"" content=""" & Created(item).ToString("yyyy-MM-dd HH:mm:ss") & """></head><body>" & item.<html>.Value & "</body></html>"
+            Return "<html><head><title>" & WebUtility.HtmlEncode(item.@title) & "</title><meta name=""date"" content=""" & Created(item).ToString("yyyy-MM-dd HH:mm:ss") & """></head><body><h1>" & WebUtility.HtmlEncode(item.@title) & "</h1>" & item.<html>.Value & "</body></html>"
         ElseIf Not p.ContainsKey("api") Then
             status = 404
             Return "Not a Fever API call."

@@ -1,6 +1,7 @@
 ' Stand-in for the WebKitBrowser control, which can't be had here: no HTML engine.
 ' It keeps DocumentText and Url, raises Navigating then Navigated after each load
-' (DocumentText, OpenDocument, Navigate) as a browser does, and paints the page's text.
+' (DocumentText, OpenDocument, Navigate) as a browser does: Navigated comes later, from
+' the message loop, once the control has a window. It paints the page's text.
 Imports System.Text.RegularExpressions
 
 Public Class WebKitBrowserNavigatingEventArgs
@@ -55,7 +56,11 @@ Public Class WebKitBrowser
         Url = target
         _documentText = text
         Invalidate()
-        RaiseEvent Navigated(Me, New WebBrowserNavigatedEventArgs(target))
+        If IsHandleCreated Then
+            BeginInvoke(New Action(Sub() RaiseEvent Navigated(Me, New WebBrowserNavigatedEventArgs(target))))
+        Else
+            RaiseEvent Navigated(Me, New WebBrowserNavigatedEventArgs(target))
+        End If
     End Sub
 
     Protected Overrides Sub OnPaint(e As PaintEventArgs)

@@ -36,11 +36,12 @@ Namespace Models
     End Structure
 
     Public Class Cell
-        Public Property Text As String = ""
+        Friend Owner As Row
+        Private _text As String = ""
+        Private _image As Image
+        Private _backColor As Color = Color.Empty
+        Private _font As Font
         Public Property Tag As Object
-        Public Property Image As Image
-        Public Property BackColor As Color = Color.Empty
-        Public Property Font As Font
         Public Property WordWrap As Boolean
         Public Property Editable As Boolean = True
 
@@ -48,13 +49,72 @@ Namespace Models
         End Sub
 
         Public Sub New(text As String, image As Image)
-            Me.Text = text
-            Me.Image = image
+            _text = text
+            _image = image
+        End Sub
+
+        Public Property Text As String
+            Get
+                Return _text
+            End Get
+            Set(value As String)
+                _text = value
+                Changed()
+            End Set
+        End Property
+
+        Public Property Image As Image
+            Get
+                Return _image
+            End Get
+            Set(value As Image)
+                _image = value
+                Changed()
+            End Set
+        End Property
+
+        Public Property BackColor As Color
+            Get
+                Return _backColor
+            End Get
+            Set(value As Color)
+                _backColor = value
+                Changed()
+            End Set
+        End Property
+
+        Public Property Font As Font
+            Get
+                Return _font
+            End Get
+            Set(value As Font)
+                _font = value
+                Changed()
+            End Set
+        End Property
+
+        Private Sub Changed()
+            If Owner IsNot Nothing AndAlso Owner.Model IsNot Nothing Then Owner.Model.Changed()
+        End Sub
+    End Class
+
+    Public Class CellCollection
+        Inherits Collection(Of Cell)
+
+        Private ReadOnly _row As Row
+
+        Friend Sub New(row As Row)
+            _row = row
+        End Sub
+
+        Protected Overrides Sub InsertItem(index As Integer, item As Cell)
+            MyBase.InsertItem(index, item)
+            If item IsNot Nothing Then item.Owner = _row
         End Sub
     End Class
 
     Public Class Row
-        Public ReadOnly Property Cells As New Collection(Of Cell)
+        Public ReadOnly Property Cells As CellCollection
         Public ReadOnly Property SubRows As RowCollection
         Public Property Tag As Object
         Public Property Parent As Row
@@ -62,6 +122,7 @@ Namespace Models
 
         Public Sub New()
             SubRows = New RowCollection(Nothing, Me)
+            Cells = New CellCollection(Me)
         End Sub
 
         ' The cells of this row that are selected.
@@ -189,7 +250,7 @@ Namespace Models
         Implements ISupportInitialize
 
         Private _tableModel As TableModel
-        Private _updating As Integer
+        Private _updating As Boolean
         Private _rowTops As New List(Of Integer)
 
         Public Event SelectionChanged As Events.SelectionEventHandler
@@ -227,12 +288,13 @@ Namespace Models
             End Get
         End Property
 
+        ' Rows are neither laid out nor painted from BeginUpdate to EndUpdate.
         Public Sub BeginUpdate()
-            _updating += 1
+            _updating = True
         End Sub
 
         Public Sub EndUpdate()
-            _updating = Math.Max(0, _updating - 1)
+            _updating = False
             Relayout()
         End Sub
 
@@ -283,7 +345,7 @@ Namespace Models
         End Function
 
         Friend Sub Relayout()
-            If _updating > 0 Then Return
+            If _updating Then Return
             _rowTops.Clear()
             Dim top As Integer = 0
             If _tableModel IsNot Nothing Then
@@ -316,7 +378,7 @@ Namespace Models
 
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             MyBase.OnPaint(e)
-            If _tableModel Is Nothing OrElse _updating > 0 Then Return
+            If _tableModel Is Nothing OrElse _updating Then Return
             Dim offset As Integer = AutoScrollPosition.Y
             For r = 0 To Math.Min(_tableModel.Rows.Count, _rowTops.Count - 1) - 1
                 Dim row As Row = _tableModel.Rows(r)

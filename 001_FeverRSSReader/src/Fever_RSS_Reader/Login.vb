@@ -6,7 +6,7 @@ Public Class Login
     Private Sub Login_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         Try
             'si le fichier de config est présent, lance la connexion automatique 
-            If System.IO.File.Exists("ressources\reader-user.xml") Then
+            If System.IO.File.Exists(IO.Path.Combine("ressources", "reader-user.xml")) Then
 
                 Dim user As XmlDocument = New System.Xml.XmlDocument()
                 user.Load("ressources\reader-user.xml")

@@ -175,12 +175,16 @@ Partial Class Reader
         Me.TreeViewMenu.Location = New System.Drawing.Point(0, 0)
         Me.TreeViewMenu.Name = "TreeViewMenu"
         TreeNode1.Name = "Node2"
+        TreeNode1.Tag = "Tous les articles"
         TreeNode1.Text = "Tous les articles"
         TreeNode2.Name = "Node3"
+        TreeNode2.Tag = "Sauvegardés"
         TreeNode2.Text = "Sauvegardés"
         TreeNode3.Name = "Node1"
+        TreeNode3.Tag = "Accès directs"
         TreeNode3.Text = "Accès directs"
         TreeNode4.Name = "Node4"
+        TreeNode4.Tag = "Abonnements"
         TreeNode4.Text = "Abonnements"
         Me.TreeViewMenu.Nodes.AddRange(New System.Windows.Forms.TreeNode() {TreeNode3, TreeNode4})
         Me.TreeViewMenu.Size = New System.Drawing.Size(181, 633)

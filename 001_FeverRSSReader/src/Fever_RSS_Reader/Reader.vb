@@ -383,10 +383,10 @@ Public Class Reader
                 Next
 
                 'trouver le node ad hoc par le nom du groupe et ajouter le flux au node
-                feednode = TreeViewMenu.Nodes.Add("\" & TreeViewMenu.Nodes(1).Tag & "\" & group_name & "\" & feed_name)
+                feednode = functions.TreeviewGetNodeByPath(TreeViewMenu, "\" & TreeViewMenu.Nodes(1).Tag & "\" & group_name & "\" & feed_name)
                 feednode.Parent.Tag = group_name
                 feednode.Tag = feed_name
-                feednode.Key = feed_url
+                feednode.Name = feed_url
 
                 TreeViewMenu.Refresh()
                 countFeeds = countFeeds + 1
@@ -454,7 +454,7 @@ Public Class Reader
 
             tabnewnodes = functions.TriAlpha(tabnewnodes)
             For i = 0 To UBound(tabnewnodes) - 1
-                newnode = TreeViewMenu.Nodes.Add("\" & TreeViewMenu.Nodes(1).Tag & "\" & tabnewnodes(i))
+                newnode = functions.TreeviewGetNodeByPath(TreeViewMenu, "\" & TreeViewMenu.Nodes(1).Tag & "\" & tabnewnodes(i))
                 newnode.Tag = tabnewnodes(i)
                 TreeViewMenu.Refresh()
             Next
@@ -500,10 +500,10 @@ Public Class Reader
                 Next
 
                 'trouver le node ad hoc par le nom du groupe et ajouter le flux au node
-                feednode = TreeViewMenu.Nodes.Add("\" & TreeViewMenu.Nodes(1).Tag & "\" & group_name & "\" & feed_name)
+                feednode = functions.TreeviewGetNodeByPath(TreeViewMenu, "\" & TreeViewMenu.Nodes(1).Tag & "\" & group_name & "\" & feed_name)
                 feednode.Parent.Tag = group_name
                 feednode.Tag = feed_name
-                feednode.Key = feed_url
+                feednode.Name = feed_url
 
                 countFeeds = countFeeds + 1
 
@@ -753,6 +753,10 @@ Public Class Reader
     End Sub
 
 
+    Private Sub TreeViewMenu_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeViewMenu.AfterSelect
+        If firstLoad = "0" Then TreeViewMenu_NodeMouseClick(sender, e.Node)
+    End Sub
+
     Private Sub TreeViewMenu_NodeMouseClick(ByVal sender As Object, ByVal onode As System.Windows.Forms.TreeNode)
 
         'Si l'on a collapsé un node, garder en mémoire la liste de lecture pour gérer l'affichage du compteur
@@ -833,7 +837,7 @@ Public Class Reader
     End Sub
 
     Private Sub DoList(ByVal ObjXml As XmlDocument, ByVal oNodeSelected As System.Windows.Forms.TreeNode)
-        Dim tabFeedCell(0, 0), tabFeedCellDate(0, 0) As Models.Cell
+        Dim tabFeedCell(,), tabFeedCellDate(,) As Models.Cell
         Dim cellEmpty, cell_col1, cell_col2 As Cell
         Dim column1 As Models.ImageColumn
         Dim column2 As Models.TextColumn
@@ -974,6 +978,8 @@ Public Class Reader
         'trier la liste par date
         Array.Sort(TabListeElements)
 
+        If TabListeElements.Count > 0 Then ReDim tabFeedCell(UBound(TabListeElements), 1), tabFeedCellDate(UBound(TabListeElements), 1)
+
         'Modification du 9 Avril 2012 : générer deux tableaux supplémentaires qui vont stocker la première ligne (faux article avec date pour tri secondaire) 
         'ainsi que la valeur de la date de tri
         For iLoop = 0 To TabListeElements.Count - 1
@@ -1037,8 +1043,6 @@ Public Class Reader
 
             End If
 
-            ReDim Preserve tabFeedCell(iLoop, 1)
-            ReDim Preserve tabFeedCellDate(iLoop, 1)
             ReDim Preserve tabDate(iLoop)
 
             tabFeedCellDate(iLoop, 0) = New Models.Cell
@@ -1086,6 +1090,7 @@ Public Class Reader
             LinkLabelStar.Visible = False
             LinkLabelReadability.Visible = False
             LinkLabelUnread.Enabled = False
+            MultiList.EndUpdate()
 
         Else
 
@@ -1094,11 +1099,13 @@ Public Class Reader
 
                 'Modification 09/04/2012 : ajouter un vrai article avec date au sein du contenu de la liste de lecture  
                 If iLoop = UBound(tabFeedCell) Then
+                    row_content = New Models.Row()
                     row_content.Cells.Add(tabFeedCellDate(iLoop, 1))
                     row_content.Tag = "date"
                     MultiList.TableModel.Rows.Add(row_content)
                 Else
                     If tabDate(iLoop + 1) <> tabDate(iLoop) Then
+                        row_content = New Models.Row()
                         row_content.Cells.Add(tabFeedCellDate(iLoop, 1))
                         row_content.Tag = "date"
                         MultiList.TableModel.Rows.Add(row_content)
@@ -1107,9 +1114,10 @@ Public Class Reader
 
 
                 'Ajouter les cellules et articles restants classiques
+                row_sub = New Models.Row()
                 row_sub.Cells.Add(tabFeedCell(iLoop, 0))
                 row_sub.Cells.Add(tabFeedCell(iLoop, 1))
-                row_content.Tag = "article"
+                row_sub.Tag = "article"
                 row_content.SubRows.Add(row_sub)
 
                 'sélectionner par défaut une ligne non marquée comme lue
@@ -1160,6 +1168,7 @@ Public Class Reader
         row_content.Cells.Add(New Models.Cell)
         row_content.Cells.Add(cell_col2)
         MultiList.TableModel.Rows.Add(row_content)
+        MultiList.EndUpdate()
 
     End Sub
 
@@ -1184,7 +1193,7 @@ Public Class Reader
             MultiList.TableModel.Rows.Add(row_content)
         Else
             Dim i As Integer
-            For i = 1 To MultiList.RowCount
+            For i = 0 To MultiList.RowCount - 1
                 If MultiList.TableModel.Rows(i).Tag = theTag Then
                     Dim cell_col3 As Cell
                     cell_col3 = New Models.Cell
@@ -1289,7 +1298,7 @@ Public Class Reader
                         LinkLabelReadStatus.Text = "Marquer non lu"
                     End If
 
-                    If MultiList.TableModel.Selections.SelectedItems(0).Cells(0).Image Is ImageList.Images(0) Then
+                    If MultiList.TableModel.Selections.SelectedItems(0).Cells(0).Image IsNot Nothing Then
                         LinkLabelStar.Text = "Marquer non sauvegardé"
                     Else
                         LinkLabelStar.Text = "Marquer sauvegardé"
@@ -1419,7 +1428,7 @@ Public Class Reader
         If LinkLabelStar.Text = "Marquer sauvegardé" Then
             'comparer pour voir si on est toujours sur la chaine connexion = AccessibleDescription
             If connstr = WebKitBrowser.AccessibleDescription Then
-                If MultiList.TableModel.Selections.SelectedItems(0).Cells(0).Image Is ImageList.Images(0) Then
+                If MultiList.TableModel.Selections.SelectedItems(0).Cells(0).Image Is Nothing Then
                     updateArticle = functions.ChangeArticleState(MultiList.TableModel.Selections.SelectedItems(0).Cells(1).Tag, "saved")
 
                     If updateArticle = "OK" Then
@@ -1429,7 +1438,7 @@ Public Class Reader
             End If
         Else
             If connstr = WebKitBrowser.AccessibleDescription Then
-                If MultiList.TableModel.Selections.SelectedItems(0).Cells(0).Image Is ImageList.Images(0) Then
+                If MultiList.TableModel.Selections.SelectedItems(0).Cells(0).Image IsNot Nothing Then
                     updateArticle = functions.ChangeArticleState(MultiList.TableModel.Selections.SelectedItems(0).Cells(1).Tag, "unsaved")
 
                     If updateArticle = "OK" Then

@@ -56,8 +56,12 @@ Public Class functions
         Dim response As String
         response = Fever_RSS_Reader.functions.WRequest(server & "/", "POST", "api&api_key=" & hashcode)
         Dim listOT As String = "[" & response & "]"
-        Dim restultJArray As JArray = JArray.Parse(listOT)
-        Dim ret As String = restultJArray(0)("auth").ToString
+        Dim ret As String
+        Try
+            ret = JArray.Parse(listOT)(0)("auth").ToString
+        Catch ex As Exception
+            Return "KO"
+        End Try
         If ret = "0" Then
             Return "403"
         Else
@@ -226,17 +230,33 @@ Public Class functions
     End Function
 
     Public Shared Function TreeviewGetNodeByPath(ByVal treeView As TreeView, ByVal path As String) As TreeNode
-        Return treeView.Nodes.Find(path, True).First()
+        'chemin "\noeud\sous-noeud" par tag ou texte ; les noeuds absents sont ajoutés
+        Dim element As TreeNode = Nothing
+        Dim nodes As TreeNodeCollection = treeView.Nodes
+        For Each part As String In path.Split("\"c).Where(Function(p) p <> "")
+            element = nodes.Cast(Of TreeNode)().FirstOrDefault(Function(n) n.Tag = part Or n.Text = part)
+            If element Is Nothing Then
+                element = nodes.Add(part)
+                element.Tag = part
+            End If
+            nodes = element.Nodes
+        Next
+        Return element
     End Function
 
     Public Shared Function TreeviewGetNodeByTag(ByVal treeView As TreeView, ByVal tag As String) As TreeNode
         Dim element As New TreeNode
-        For Each elt As TreeNode In treeView.Nodes
+        Dim pending As New Queue(Of TreeNode)(treeView.Nodes.Cast(Of TreeNode)())
+        While pending.Count > 0
+            Dim elt As TreeNode = pending.Dequeue()
             If elt.Tag = tag Then
                 element = elt
-                Exit For
+                Exit While
             End If
-        Next
+            For Each child As TreeNode In elt.Nodes
+                pending.Enqueue(child)
+            Next
+        End While
         Return element
     End Function
 

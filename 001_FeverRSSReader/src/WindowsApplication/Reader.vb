@@ -105,7 +105,7 @@ Public Class Reader
         Dim fileReader As IO.StreamReader
         Dim fileContent As String
 
-        If System.IO.File.Exists(Environ("AppData") & "\" & Application.ProductName & "\" & user_info_file) Then
+        If System.IO.File.Exists(IO.Path.Combine(Environ("AppData"), Application.ProductName, user_info_file)) Then
             ' Get language
             readerinfo = New XmlDocument
             fileReader = New IO.StreamReader(Environ("AppData") & "\" & Application.ProductName & "\" & user_info_file)

@@ -102,8 +102,8 @@ Partial Public Class functions
                 Return "403"
             End If
 
-            If Not System.IO.File.Exists(Environ("AppData") & "\" & Application.ProductName & "\" & Reader.user_info_file) Then
-                If Not System.IO.Directory.Exists(Environ("AppData") & "\" & Application.ProductName) Then
+            If Not System.IO.File.Exists(IO.Path.Combine(Environ("AppData"), Application.ProductName, Reader.user_info_file)) Then
+                If Not System.IO.Directory.Exists(IO.Path.Combine(Environ("AppData"), Application.ProductName)) Then
                     System.IO.Directory.CreateDirectory(Environ("AppData") & "\" & Application.ProductName)
                 End If
 
