@@ -3,12 +3,12 @@ Friend Module StandIn
     Friend Const Mail As String = "reader@example.com"
     Friend Const Password As String = "fever"
 
-    Friend Function StartServer() As FeverServer.Server
+    Friend Function StartServer(Optional dataFile As String = Nothing) As FeverServer.Server
         Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         probe.Start()
         Dim port As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
         probe.Stop()
-        Dim server As New FeverServer.Server(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data.xml"), port)
+        Dim server As New FeverServer.Server(If(dataFile, IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data.xml")), port)
         server.Start()
         Return server
     End Function
@@ -17,10 +17,19 @@ Friend Module StandIn
         Return Fever_RSS_Reader.functions.MD5(Mail & ":" & Password)
     End Function
 
+    ' Marks an item on the server as another reader would.
+    Friend Sub Mark(server As FeverServer.Server, id As String, state As String)
+        Fever_RSS_Reader.functions.WRequest(server.BaseUrl & "/", "POST", "api&mark=item&as=" & state & "&id=" & id & "&api_key=" & ApiKey())
+    End Sub
+
     ' The ids of the server's unread items.
     Friend Function UnreadIds(server As FeverServer.Server) As String()
+        Return IdList(server, "unread_item_ids")
+    End Function
+
+    Friend Function IdList(server As FeverServer.Server, list As String) As String()
         Dim answer As New Xml.XmlDocument()
-        answer.LoadXml(Fever_RSS_Reader.functions.WRequest(server.BaseUrl & "/", "POST", "api=xml&unread_item_ids&api_key=" & ApiKey()))
-        Return answer.SelectSingleNode("/response/unread_item_ids").InnerText.Split(","c)
+        answer.LoadXml(Fever_RSS_Reader.functions.WRequest(server.BaseUrl & "/", "POST", "api=xml&" & list & "&api_key=" & ApiKey()))
+        Return answer.SelectSingleNode("/response/" & list).InnerText.Split(","c)
     End Function
 End Module

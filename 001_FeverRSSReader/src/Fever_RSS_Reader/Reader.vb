@@ -139,7 +139,7 @@ Public Class Reader
 
     Private Sub logout_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles logout.LinkClicked
 
-        Dim DEmail As New IO.FileInfo("ressources\reader-user.xml")
+        Dim DEmail As New IO.FileInfo(IO.Path.Combine("ressources", "reader-user.xml"))
         DEmail.Delete()
         Me.Hide()
         Login.Show()
