@@ -224,12 +224,21 @@ Public Class AppReaderTests
     End Sub
 
     <Fact>
-    Public Sub LogOffDeletesTheUserAndShowsTheLogin()
+    Public Sub LogOffDeletesTheUserAndTheLoginSignsInAgain()
         Dim form = SignedIn()
         Raise(form, "logout_LinkClicked", form.logout, Nothing)
         Assert.False(IO.File.Exists("ressources/reader-user.xml"))
-        Assert.False(form.Visible)
-        Assert.True(Global.My.MyProject.Forms.Login.Visible)
+        Assert.True(form.IsDisposed)
+        Dim login As Login = Global.My.MyProject.Forms.Login
+        Assert.True(login.Visible)
+        login.server.Text = server.BaseUrl
+        login.mail.Text = Mail
+        login.password.Text = Password
+        Reader.firstLoad = Nothing
+        login.submit.PerformClick()
+        Pump(Function() Reader.firstLoad = "0")
+        Assert.True(login.IsDisposed)
+        Assert.Equal("Tous les articles (39)", Global.My.MyProject.Forms.Reader.TreeViewMenu.Nodes(0).Nodes(0).Text)
     End Sub
 
     <Fact>

@@ -141,8 +141,8 @@ Public Class Reader
 
         Dim DEmail As New IO.FileInfo(IO.Path.Combine("ressources", "reader-user.xml"))
         DEmail.Delete()
-        Me.Hide()
         Login.Show()
+        Me.Close()
 
     End Sub
 
