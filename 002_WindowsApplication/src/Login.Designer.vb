@@ -30,6 +30,8 @@ Partial Class Login
         Me.submit = New System.Windows.Forms.Button()
         Me.mail = New System.Windows.Forms.TextBox()
         Me.password = New System.Windows.Forms.TextBox()
+        Me.server = New System.Windows.Forms.TextBox()
+        Me.Label5 = New System.Windows.Forms.Label()
         Me.SuspendLayout()
         '
         'Label1
@@ -69,10 +71,22 @@ Partial Class Login
         Me.password.Name = "password"
         Me.password.UseSystemPasswordChar = True
         '
+        'server
+        '
+        resources.ApplyResources(Me.server, "server")
+        Me.server.Name = "server"
+        '
+        'Label5
+        '
+        resources.ApplyResources(Me.Label5, "Label5")
+        Me.Label5.Name = "Label5"
+        '
         'Login
         '
         resources.ApplyResources(Me, "$this")
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.Controls.Add(Me.server)
+        Me.Controls.Add(Me.Label5)
         Me.Controls.Add(Me.password)
         Me.Controls.Add(Me.mail)
         Me.Controls.Add(Me.submit)
@@ -93,5 +107,7 @@ Partial Class Login
     Friend WithEvents submit As System.Windows.Forms.Button
     Friend WithEvents mail As System.Windows.Forms.TextBox
     Friend WithEvents password As System.Windows.Forms.TextBox
+    Friend WithEvents server As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
 
 End Class

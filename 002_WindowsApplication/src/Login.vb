@@ -1,27 +1,26 @@
 Imports System.Xml
-Imports System.Text
-Imports System.Security.Cryptography
 
 Public Class Login
 
     ''' <summary>
-    ''' Tries automatic sign-in from the saved file. On success Exit Sub skips showing this form.
+    ''' Tries automatic sign-in from the saved encrypted user file. On success Exit Sub skips showing this form.
     ''' Any exception, including a missing element, shows its message and falls through to the form.
     ''' </summary>
     Private Sub Login_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            Dim pubFileName As String = "ressources\reader-user.xml"
+            Dim pubFileName As String = IO.Path.Combine(Environ("AppData"), Application.ProductName, Reader.user_info_file)
             If System.IO.File.Exists(pubFileName) Then
                 'file already exists
                 Dim xml As XmlDocument = New XmlDocument()
-                xml.Load("ressources\reader-user.xml")
+                xml.LoadXml(functions.Decrypt(System.IO.File.ReadAllText(pubFileName)))
+                Dim userServer As String = xml.DocumentElement.SelectSingleNode("/user/server").InnerText
                 Dim userLogin As String = xml.DocumentElement.SelectSingleNode("/user/email").InnerText
-                Dim password As String = ReadStoredPassword(xml.DocumentElement.SelectSingleNode("/user/password").InnerText)
+                Dim password As String = xml.DocumentElement.SelectSingleNode("/user/password").InnerText
                 xml = Nothing
                 ' tests login
-                Dim response As String = functions.DoLogin(userLogin, password)
+                Dim response As String = functions.DoLogin(userServer, userLogin, password)
                 If response <> "KO" And response <> "403" Then
-                    functions.AuthCode = response
+                    functions.APIKey = response
                     Reader.Show()
                     Exit Sub
                 End If
@@ -37,7 +36,7 @@ Public Class Login
     Private Sub submit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles submit.Click
         If functions.EmailValide(mail.Text) = True Then
             submit.Text = "Connexion..."
-            Dim token As String = functions.DoLogin(mail.Text, password.Text)
+            Dim token As String = functions.DoLogin(server.Text, mail.Text, password.Text)
             ' Anything other than "KO" or "403" is treated as a token.
             Select Case token
                 Case "KO"
@@ -49,7 +48,7 @@ Public Class Login
                     MessageBox.Show("Erreur d'identification, veuillez vérifier les informations saisies.")
                     mail.Focus()
                 Case Else
-                    functions.AuthCode = token
+                    functions.APIKey = token
                     Reader.Show()
             End Select
         Else
@@ -104,19 +103,4 @@ Public Class Login
     Private Sub password_Enter(ByVal sender As Object, ByVal e As EventArgs) Handles password.Enter
         password.SelectAll()
     End Sub
-
-    ''' <summary>
-    ''' Accepts a protected Base64 value. Text that is not Base64, or cannot be unprotected for this
-    ''' user, is returned unchanged.
-    ''' </summary>
-    Private Shared Function ReadStoredPassword(ByVal stored As String) As String
-        Try
-            Dim data As Byte() = ProtectedData.Unprotect(Convert.FromBase64String(stored), Nothing, DataProtectionScope.CurrentUser)
-            Return Encoding.UTF8.GetString(data)
-        Catch ex As FormatException
-            Return stored
-        Catch ex As CryptographicException
-            Return stored
-        End Try
-    End Function
 End Class

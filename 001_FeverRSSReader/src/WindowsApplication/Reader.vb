@@ -922,7 +922,7 @@ Public Class Reader
                     ' Update node tree item
                     Dim oNode As TreeNode
                     oNode = functions.TreeviewGetNodeByTag(TreeViewMenu.Nodes(1).Nodes, feedname)
-                    If oNode.Tag = "" Then Exit Sub
+                    If oNode Is Nothing OrElse oNode.Tag = "" Then Exit Sub
                     stringSource = oNode.Text
                     var = stringSource.Substring(InStr(stringSource, "("), InStr(stringSource, ")") - InStr(stringSource, "(") - 1)
                     If var = "1" Then
@@ -1022,7 +1022,7 @@ Public Class Reader
                     ' Update node servertree counter if var <> "" or not bold
                     Dim oNode As TreeNode
                     oNode = functions.TreeviewGetNodeByTag(TreeViewMenu.Nodes(1).Nodes, feedname)
-                    If oNode.Tag = "" Then Exit Sub
+                    If oNode Is Nothing OrElse oNode.Tag = "" Then Exit Sub
                     stringSource = oNode.Text
                     If Not oNode.NodeFont.Bold Then
                         oNode.Text = oNode.Tag & " (1)"
