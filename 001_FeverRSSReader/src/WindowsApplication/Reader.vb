@@ -114,7 +114,7 @@ Public Class Reader
             readerinfo.LoadXml(fileContent)
             readerinfoNode = readerinfo.SelectSingleNode("/user/language")
             If readerinfoNode IsNot Nothing Then
-                language_form = readerinfoNode.FirstChild.InnerText
+                language_form = readerinfoNode.InnerText
                 Threading.Thread.CurrentThread.CurrentUICulture = New System.Globalization.CultureInfo(language_form)
             Else
                 language_form = System.Globalization.CultureInfo.CurrentCulture.ToString
@@ -323,7 +323,7 @@ Public Class Reader
         Else
             'Treatment finised
             Dim i As Integer
-            For i = 1 To ListView.Items.Count
+            For i = 0 To ListView.Items.Count - 1
                 If ListView.Items(i).Tag = theTag Then
                     With ListView.Items(i)
                         .Font = New Font(ListView.Font.Name, ListView.Font.Size, FontStyle.Regular)
