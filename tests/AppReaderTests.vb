@@ -3,27 +3,11 @@ Imports Fever_RSS_Reader
 Imports XPTable.Models
 
 Public Class AppReaderTests
-    Implements IDisposable
-
-    Private ReadOnly server As FeverServer.Server
-    Private ReadOnly dataFile As String = IO.Path.GetTempFileName()
-    Private ReadOnly boxes As IDisposable = WatchMessageBoxes()
+    Inherits ReaderJobs
 
     Public Sub New()
-        IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data.xml"), dataFile, True)
-        server = StartServer(dataFile)
+        MyBase.New("ressources/reader-user.xml")
         Reader.firstLoad = Nothing
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each form In Application.OpenForms.Cast(Of Form)().ToList()
-            form.Close()
-        Next
-        server.Stop()
-        IO.File.Delete("ressources/reader-user.xml")
-        IO.File.Delete(dataFile)
-        boxes.Dispose()
-        Assert.Empty(Shown)
     End Sub
 
     ' Signs in (saving the user as the Login does) and opens the Reader until its data is loaded.
@@ -213,10 +197,7 @@ Public Class AppReaderTests
     <Fact>
     Public Sub RefreshReloadsTheCountersWithTheServersNewArticles()
         Dim form = SignedIn()
-        Dim data = XDocument.Load(dataFile)
-        data.Root.Element("items").Add(New XElement("item", New XAttribute("id", "61"), New XAttribute("feed_id", "1"), New XAttribute("age", "0"), New XAttribute("title", "Article 61"), New XElement("html", "<p>Nouveau</p>")))
-        data.Save(dataFile)
-        IO.File.SetLastWriteTimeUtc(dataFile, DateTime.UtcNow.AddMinutes(1))
+        AddItem("61", "1")
         form.MenuItemRefresh.PerformClick()
         Assert.Equal("Tous les articles (40)", form.TreeViewMenu.Nodes(0).Nodes(0).Text)
         Assert.Equal("Le Quotidien (5)", form.TreeViewMenu.Nodes(1).Nodes(0).Nodes(0).Text)

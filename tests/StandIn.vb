@@ -33,3 +33,41 @@ Friend Module StandIn
         Return answer.SelectSingleNode("/response/" & list).InnerText.Split(","c)
     End Function
 End Module
+
+' A stand-in server on a copy of its data file for one test; at the end the forms are closed, the
+' user file deleted, and no message box may have been shown but those a test asked for.
+Public MustInherit Class ReaderJobs
+    Implements IDisposable
+
+    Protected ReadOnly server As FeverServer.Server
+    Protected ReadOnly dataFile As String = IO.Path.GetTempFileName()
+    Private ReadOnly userFile As String
+    Private ReadOnly boxes As IDisposable = WatchMessageBoxes()
+    Private ReadOnly culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentUICulture
+
+    Protected Sub New(userFile As String)
+        Me.userFile = userFile
+        IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data.xml"), dataFile, True)
+        server = StartServer(dataFile)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each form In Application.OpenForms.Cast(Of Form)().ToList()
+            form.Close()
+        Next
+        server.Stop()
+        IO.File.Delete(userFile)
+        IO.File.Delete(dataFile)
+        Threading.Thread.CurrentThread.CurrentUICulture = culture
+        boxes.Dispose()
+        Assert.Empty(Shown)
+    End Sub
+
+    ' Adds an unread item of the feed, as the server's data changes.
+    Protected Sub AddItem(id As String, feed As String)
+        Dim data = XDocument.Load(dataFile)
+        data.Root.Element("items").Add(New XElement("item", New XAttribute("id", id), New XAttribute("feed_id", feed), New XAttribute("age", "0"), New XAttribute("title", "Article " & id), New XElement("html", "<p>Nouveau</p>")))
+        data.Save(dataFile)
+        IO.File.SetLastWriteTimeUtc(dataFile, DateTime.UtcNow.AddMinutes(1))
+    End Sub
+End Class

@@ -2,29 +2,12 @@
 Imports WindowsApplication
 
 Public Class WindowsApplicationReaderTests
-    Implements IDisposable
+    Inherits ReaderJobs
 
     Private Shared ReadOnly UserFile As String = Environ("AppData") & "/WindowsApplication/reader-user.txt"
-    Private ReadOnly server As FeverServer.Server
-    Private ReadOnly dataFile As String = IO.Path.GetTempFileName()
-    Private ReadOnly boxes As IDisposable = WatchMessageBoxes()
-    Private ReadOnly culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentUICulture
 
     Public Sub New()
-        IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data.xml"), dataFile, True)
-        server = StartServer(dataFile)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each form In Application.OpenForms.Cast(Of Form)().ToList()
-            form.Close()
-        Next
-        server.Stop()
-        IO.File.Delete(UserFile)
-        IO.File.Delete(dataFile)
-        Threading.Thread.CurrentThread.CurrentUICulture = culture
-        boxes.Dispose()
-        Assert.Empty(Shown)
+        MyBase.New(UserFile)
     End Sub
 
     ' Signs in (writing the user file as the Login does) and opens a new Reader until its data is loaded.
@@ -218,10 +201,7 @@ Public Class WindowsApplicationReaderTests
     <Fact>
     Public Sub RefreshNowReloadsTheCountersWithTheServersNewItems()
         Dim form = SignedIn()
-        Dim data = XDocument.Load(dataFile)
-        data.Root.Element("items").Add(New XElement("item", New XAttribute("id", "61"), New XAttribute("feed_id", "3"), New XAttribute("age", "0"), New XAttribute("title", "Article 61"), New XElement("html", "<p>Nouveau</p>")))
-        data.Save(dataFile)
-        IO.File.SetLastWriteTimeUtc(dataFile, DateTime.UtcNow.AddMinutes(1))
+        AddItem("61", "3")
         form.RefreshNowToolStripMenuItem.PerformClick()
         Assert.Equal("All items (35)", form.TreeViewMenu.Nodes(0).Nodes(0).Text)
         Assert.Equal("Sciences (6)", form.TreeViewMenu.Nodes(1).Nodes(1).Text)
