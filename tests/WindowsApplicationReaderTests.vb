@@ -209,6 +209,13 @@ Public Class WindowsApplicationReaderTests
     End Sub
 
     <Fact>
+    Public Sub FileQuitClosesTheReader()
+        Dim form = SignedIn()
+        form.QuitToolStripMenuItem.PerformClick()
+        Assert.True(form.IsDisposed)
+    End Sub
+
+    <Fact>
     Public Sub LogOffDeletesTheUserFileAndShowsTheLogin()
         Dim form = SignedIn()
         Raise(form, "logout_LinkClicked", form.logout, Nothing)
