@@ -163,8 +163,9 @@ Namespace Models
 
         Protected Overrides Sub ClearItems()
             MyBase.ClearItems()
-            If _model IsNot Nothing Then _model.Selections.Position = New CellPos With {.Row = -1}
-            If _model IsNot Nothing Then _model.Changed()
+            If _model Is Nothing Then Return
+            _model.Selections.Position = New CellPos With {.Row = -1}
+            _model.Changed()
         End Sub
     End Class
 
