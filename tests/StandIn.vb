@@ -63,11 +63,28 @@ Public MustInherit Class ReaderJobs
         Assert.Empty(Shown)
     End Sub
 
-    ' Adds an unread item of the feed, as the server's data changes.
-    Protected Sub AddItem(id As String, feed As String)
+    ' Changes the server's data (its root element), as another reader would.
+    Protected Sub ChangeData(change As Action(Of XElement))
         Dim data = XDocument.Load(dataFile)
-        data.Root.Element("items").Add(New XElement("item", New XAttribute("id", id), New XAttribute("feed_id", feed), New XAttribute("age", "0"), New XAttribute("title", "Article " & id), New XElement("html", "<p>Nouveau</p>")))
+        change(data.Root)
         data.Save(dataFile)
         IO.File.SetLastWriteTimeUtc(dataFile, DateTime.UtcNow.AddMinutes(1))
+    End Sub
+
+    ' Adds an unread item of the feed, as the server's data changes.
+    Protected Sub AddItem(id As String, feed As String)
+        ChangeData(Sub(data) data.Element("items").Add(New XElement("item", New XAttribute("id", id), New XAttribute("feed_id", feed), New XAttribute("age", "0"), New XAttribute("title", "Article " & id), New XElement("html", "<p>Nouveau</p>"))))
+    End Sub
+
+    ' Adds a group with no feed, "Zoologie", which sorts last, and two feeds in no group: "Sans Groupe" (7) before
+    ' the grouped feeds and "Hors Série" (8) after them, each with an unread item (62, 63).
+    Protected Sub AddGroupAndFeedsWithoutEachOther()
+        ChangeData(Sub(data)
+                       data.Element("groups").Add(New XElement("group", New XAttribute("id", "4"), New XAttribute("title", "Zoologie"), New XAttribute("feeds", "")))
+                       data.Element("feeds").AddFirst(New XElement("feed", New XAttribute("id", "7"), New XAttribute("title", "Sans Groupe"), New XAttribute("url", "http://sans-groupe.example/rss"), New XAttribute("is_spark", "0")))
+                       data.Element("feeds").Add(New XElement("feed", New XAttribute("id", "8"), New XAttribute("title", "Hors Série"), New XAttribute("url", "http://hors-serie.example/rss"), New XAttribute("is_spark", "0")))
+                   End Sub)
+        AddItem("62", "7")
+        AddItem("63", "8")
     End Sub
 End Class

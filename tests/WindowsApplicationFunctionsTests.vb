@@ -10,6 +10,7 @@ Public Class WindowsApplicationFunctionsTests
         Try
             Assert.Equal("403", functions.DoLogin(server.BaseUrl, Mail, "wrong"))
             Assert.Equal("KO", functions.DoLogin("http://127.0.0.1:1", Mail, Password))
+            Assert.Equal("", functions.WRequest("http://127.0.0.1:1/", "POST", "api"))
             Assert.False(IO.File.Exists(UserFile))
             Assert.Equal(ApiKey(), functions.DoLogin(server.BaseUrl, Mail, Password))
             Dim user As New Xml.XmlDocument()
@@ -35,6 +36,7 @@ Public Class WindowsApplicationFunctionsTests
             Dim items = functions.GetFeedXML(String.Join(",", Enumerable.Range(1, 60)), "unread").SelectNodes("/response/items/item")
             Assert.Equal(60, items.Count)
             Assert.Equal("Actualités", items.Cast(Of Xml.XmlNode)().First(Function(i) i.SelectSingleNode("id").InnerText = "30").SelectSingleNode("group_name").InnerText)
+            Assert.All(items.Cast(Of Xml.XmlNode)().Where(Function(i) i.SelectSingleNode("feed_id").InnerText <> "1"), Sub(i) Assert.Equal("", i.SelectSingleNode("group_name").InnerText))
         Finally
             server.Stop()
         End Try
@@ -50,6 +52,7 @@ Public Class WindowsApplicationFunctionsTests
             Assert.DoesNotContain("58", UnreadIds(server))
             Assert.Equal("OK", functions.ChangeItemState("58", "unread"))
             Assert.Contains("58", UnreadIds(server))
+            Assert.Equal("KO", functions.ChangeItemState("58", "starred"))
             functions.APIKey = "wrong"
             Assert.Equal("KO", functions.ChangeItemState("58", "saved"))
         Finally

@@ -105,6 +105,16 @@ Public Class WindowsApplicationReaderTests
     End Sub
 
     <Fact>
+    Public Sub AGroupWithoutFeedsAndFeedsWithoutGroupHaveTheirNodesAndItems()
+        AddGroupAndFeedsWithoutEachOther()
+        Dim form = SignedIn()
+        Dim tree = form.TreeViewMenu
+        Assert.Equal({"Actualités (14)", "Sciences (5)", "Technologie (15)", "Zoologie", ""}, Texts(tree.Nodes(1).Nodes))
+        Assert.Equal({"Sans Groupe (1)", "Hors Série (1)"}, Texts(tree.Nodes(1).Nodes(4).Nodes))
+        Assert.Equal({"62", "63"}, Items(Choose(form, tree.Nodes(1).Nodes(4))).Select(Function(i) CStr(i.Tag)).OrderBy(Function(t) t))
+    End Sub
+
+    <Fact>
     Public Sub TheLanguageOfTheUserFileIsTheReadersLanguage()
         WriteUser("fr")
         Dim form = SignedIn()
@@ -202,9 +212,11 @@ Public Class WindowsApplicationReaderTests
     Public Sub RefreshNowReloadsTheCountersWithTheServersNewItems()
         Dim form = SignedIn()
         AddItem("61", "3")
+        AddGroupAndFeedsWithoutEachOther()
         form.RefreshNowToolStripMenuItem.PerformClick()
-        Assert.Equal("All items (35)", form.TreeViewMenu.Nodes(0).Nodes(0).Text)
-        Assert.Equal("Sciences (6)", form.TreeViewMenu.Nodes(1).Nodes(1).Text)
+        Assert.Equal("All items (37)", form.TreeViewMenu.Nodes(0).Nodes(0).Text)
+        Assert.Equal({"Actualités (14)", "Sciences (6)", "Technologie (15)", "Zoologie", ""}, Texts(form.TreeViewMenu.Nodes(1).Nodes))
+        Assert.Equal({"Sans Groupe (1)", "Hors Série (1)"}, Texts(form.TreeViewMenu.Nodes(1).Nodes(4).Nodes))
         Assert.Contains("61", Items(Choose(form, form.TreeViewMenu.Nodes(1).Nodes(1))).Select(Function(i) CStr(i.Tag)))
     End Sub
 

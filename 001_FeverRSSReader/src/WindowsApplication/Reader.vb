@@ -369,7 +369,7 @@ Public Class Reader
             ' Save subscriptions list in Treeview
 
             subscriptionGROUPNAME = My.Resources._code_subscriptions
-            For i = 0 To UBound(tmpSubscriptionsGroup) - 1
+            For i = 0 To UBound(tmpSubscriptionsGroup)
                 If Not (functions.AddFullPathToTreeView(TreeViewMenu, subscriptionGROUPNAME & "\" & tmpSubscriptionsGroup(i))) Then
                     MessageBox.Show(My.Resources._code_error_creating_group_list)
                     Exit Sub
@@ -393,6 +393,7 @@ Public Class Reader
             feeditems = docresult.DocumentElement.SelectNodes("feeds/feed")
             For Each feeditem In feeditems
                 ReDim Preserve ArrFeedsGroup(k)
+                feedGROUPNAME = ""
                 tmpSubscriptionsFeedName = feeditem.SelectSingleNode("title").InnerText
                 tmpSubscriptionsFeedID = feeditem.SelectSingleNode("id").InnerText
                 ArrFeedsGroup(k).id = tmpSubscriptionsFeedID
@@ -428,7 +429,7 @@ Public Class Reader
                         oFeedNode = functions.TreeviewGetNodeByPath(TreeViewMenu, (TreeViewMenu.Nodes(1).Tag & "\" & feedGROUPNAME & "\" & tmpSubscriptionsFeedName))
                         oFeedNode.Parent.Tag = feedGROUPNAME
                         oFeedNode.Tag = tmpSubscriptionsFeedName
-                        TreeViewMenu.Nodes(1).Nodes(i).Tag = tmpSubscriptionsGroup(i)
+                        If i <= UBound(tmpSubscriptionsGroup) Then TreeViewMenu.Nodes(1).Nodes(TreeViewMenu.Nodes(1).Tag & "\" & tmpSubscriptionsGroup(i)).Tag = tmpSubscriptionsGroup(i)
                     End If
                 End If
                 k = k + 1
@@ -498,6 +499,11 @@ Public Class Reader
                     If CType(nodeitem.SelectSingleNode("created_on_time").InnerText, Double) >= dtTimestampDuration Then
                         max_id = nodeitem.SelectSingleNode("id").InnerText
                         feed_id = nodeitem.SelectSingleNode("feed_id").InnerText
+                        feedname = ""
+                        feed_url = ""
+                        is_spark = ""
+                        group_id = ""
+                        group_name = ""
                         For j = 0 To UBound(ArrFeedsGroup)
                             If ArrFeedsGroup(j).id = feed_id Then
                                 feedname = ArrFeedsGroup(j).name
@@ -601,7 +607,7 @@ Public Class Reader
             ' sort alphabetically
             tmpSubscriptionsGroup = functions.SortAlpha(tmpSubscriptionsGroup)
             ' Save subscription groups list in Treeview
-            For i = 0 To UBound(tmpSubscriptionsGroup) - 1
+            For i = 0 To UBound(tmpSubscriptionsGroup)
                 If Not functions.AddFullPathToTreeView(TreeViewMenu, TreeViewMenu.Nodes(1).Tag & "\" & tmpSubscriptionsGroup(i)) Then
                     MessageBox.Show(My.Resources._code_error_while_updating_group_list)
                     Exit Sub
@@ -619,6 +625,7 @@ Public Class Reader
             feeditems = docresult.DocumentElement.SelectNodes("feeds/feed")
             For Each feeditem In feeditems
                 ReDim Preserve ArrFeedsGroup(k)
+                subscriptionGROUPNAME = ""
                 tmpSubscriptionsFeedName = feeditem.SelectSingleNode("title").InnerText
                 tmpSubscriptionsFeedID = feeditem.SelectSingleNode("id").InnerText
                 ArrFeedsGroup(k).id = tmpSubscriptionsFeedID
@@ -656,7 +663,7 @@ Public Class Reader
                             oFeedNode = functions.TreeviewGetNodeByPath(TreeViewMenu, TreeViewMenu.Nodes(1).Tag & "\" & subscriptionGROUPNAME & "\" & tmpSubscriptionsFeedName)
                             oFeedNode.Parent.Tag = subscriptionGROUPNAME
                             oFeedNode.Tag = tmpSubscriptionsFeedName
-                            TreeViewMenu.Nodes(1).Nodes(i).Tag = tmpSubscriptionsGroup(i)
+                            If i <= UBound(tmpSubscriptionsGroup) Then TreeViewMenu.Nodes(1).Nodes(TreeViewMenu.Nodes(1).Tag & "\" & tmpSubscriptionsGroup(i)).Tag = tmpSubscriptionsGroup(i)
                         End If
                     End If
                 End If
@@ -931,7 +938,7 @@ Public Class Reader
                     Else
                         oNode.Text = oNode.Tag & " (" & var - 1 & ")"
                     End If
-                    If oNode.Parent.Parent IsNot Nothing Then
+                    If oNode.Parent.Parent IsNot Nothing AndAlso oNode.Parent.Tag <> "" Then
                         Dim oParentNode As TreeNode
                         oParentNode = oNode.Parent
                         stringSource = oParentNode.Text
@@ -1032,7 +1039,7 @@ Public Class Reader
                         oNode.Text = oNode.Tag & " (" & CType(var, Double) + 1 & ")"
                     End If
                     'Test if unread item is in a group
-                    If oNode.Parent.Parent IsNot Nothing Then
+                    If oNode.Parent.Parent IsNot Nothing AndAlso oNode.Parent.Tag <> "" Then
                         Dim oParentNode As TreeNode
                         oParentNode = oNode.Parent
                         stringSource = oParentNode.Text
@@ -1409,7 +1416,7 @@ Public Class Reader
                                 ' test item already saved by user
                                 checknode = .DocumentElement.SelectNodes("items/item")
                                 For Each checkitem In checknode
-                                    If checkitem.SelectSingleNode("id").InnerText = ArrFeedsGroup(cntnode).id Then
+                                    If checkitem.SelectSingleNode("id").InnerText = ArrHotLinksList(cntxml).item_id Then
                                         testvalue = 1
                                         Exit For
                                     End If
@@ -1434,7 +1441,7 @@ Public Class Reader
                     .BackColor = colorOdd
                     .Font = New Font(ListView.Font.Name, ListView.Font.Size + 1, FontStyle.Bold)
                     ' Set bold depending on the read status
-                    If ArrHotLinksListItems(UBound(ArrHotLinksListItems)).is_read = "0" Then
+                    If Array.Exists(ArrHotLinksListItems, Function(x) x.id = ArrHotLinksList(cntxml).item_id AndAlso x.is_read = "0") Then
                         .Font = New Font(ListView.Font.Name, ListView.Font.Size, FontStyle.Bold)
                     Else
                         .Font = New Font(ListView.Font.Name, ListView.Font.Size, FontStyle.Regular)
@@ -1563,6 +1570,7 @@ Public Class Reader
                     MessageBox.Show(My.Resources._code_error_creating_reading_list & " " & ex.Message)
                 End Try
             Next
+            ReDim Preserve ArrReadingListItems(cntitems - 1)
             '
             ' Creating the listview depending on the content of ArrReadingListItems
             '
@@ -1781,7 +1789,7 @@ Public Class Reader
     Private Sub ListView_KeyDown(sender As Object, e As KeyEventArgs) Handles ListView.KeyDown
         If WebBrowser.AccessibleDescription <> "" And e.KeyValue = 120 Then
             ' F9 = Browser 
-            WebBrowser.Navigate("http://www.instapaper.com/m?u=" & WebBrowser.AccessibleDescription)
+            WebBrowser.Navigate("http://www.instapaper.com/m?u=" & HttpUtility.UrlEncode(WebBrowser.AccessibleDescription))
         End If
         If WebBrowser.AccessibleDescription <> "" And e.KeyValue = 121 Then
             ' F10 = Mark

@@ -46,7 +46,7 @@ Partial Public Class functions
 
         Catch e As Exception
 
-            responseData = My.Resources._code_error_occured & " : " & e.Message
+            responseData = ""
 
         End Try
 
@@ -249,6 +249,11 @@ Partial Public Class functions
 
             For Each xmlNode As XmlNode In listNodes
 
+                feedName = ""
+                feedURL = ""
+                groupId = ""
+                groupName = ""
+                is_spark = ""
                 Dim fluxId As String = xmlNode.SelectSingleNode("feed_id").InnerText
                 Dim detailElm As Integer
 
@@ -378,15 +383,19 @@ Partial Public Class functions
                 response = ""
         End Select
 
-        Dim jsonSerializer As New System.Web.Script.Serialization.JavaScriptSerializer()
-        Dim resultTypedArray As Dictionary(Of String, String) = jsonSerializer.Deserialize(Of Dictionary(Of String, String))(response)
-        Dim auth_response As String = resultTypedArray("auth").ToString()
+        Try
+            Dim jsonSerializer As New System.Web.Script.Serialization.JavaScriptSerializer()
+            Dim resultTypedArray As Dictionary(Of String, String) = jsonSerializer.Deserialize(Of Dictionary(Of String, String))(response)
+            Dim auth_response As String = resultTypedArray("auth").ToString()
 
-        If auth_response = "1" Then
-            Return "OK"
-        Else
+            If auth_response = "1" Then
+                Return "OK"
+            Else
+                Return "KO"
+            End If
+        Catch e As Exception
             Return "KO"
-        End If
+        End Try
 
     End Function
 
@@ -461,6 +470,7 @@ Partial Public Class functions
                     Else
                         tn = tn.Nodes.Add(strPathKey, arrFolders(i))
                     End If
+                    tn.Tag = arrFolders(i)
                 Else
                     tn = tns(0)
                 End If
@@ -526,9 +536,8 @@ Partial Public Class functions
     ''' <returns>DateTime</returns>
     Public Shared Function TimestampToDateTime(ByVal UnixTimeStamp As Long) As DateTime
 
-        Dim utcOffset As TimeSpan = TimeZone.CurrentTimeZone.GetUtcOffset(DateTime.Now)
-        Dim unixStartTime As DateTime = New DateTime(1970, 1, 1, 0, 0, 0)
-        Dim localDateTime As DateTime = unixStartTime.AddSeconds(UnixTimeStamp + utcOffset.TotalSeconds)
+        Dim unixStartTime As DateTime = New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)
+        Dim localDateTime As DateTime = unixStartTime.AddSeconds(UnixTimeStamp).ToLocalTime()
         Return localDateTime
 
     End Function
@@ -713,7 +722,7 @@ Partial Public Class functions
             Dim match As Match
 
             For Each match In reg.Matches(e_txt)
-                e_txt = Replace(e_txt, match.Value, ChrW(CInt(ht.Item(match.Value))))
+                If ht.ContainsKey(match.Value) Then e_txt = Replace(e_txt, match.Value, ChrW(CInt(ht.Item(match.Value))))
             Next
         End If
 
