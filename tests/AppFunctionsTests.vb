@@ -7,6 +7,7 @@ Public Class AppFunctionsTests
         Dim server = StartServer()
         Try
             Assert.Equal("403", functions.DoLogin(server.BaseUrl, Mail, "wrong"))
+            Assert.Equal("", functions.WRequest("http://127.0.0.1:1/", "POST", "api"))
             Assert.False(IO.File.Exists("ressources/reader-user.xml"))
             Assert.Equal(ApiKey(), functions.DoLogin(server.BaseUrl, Mail, Password))
             Dim user As New Xml.XmlDocument()
@@ -35,6 +36,7 @@ Public Class AppFunctionsTests
             Dim recent = functions.GetFeedXML(ids, "unread").SelectNodes("/response/items/item")
             Assert.Equal(53, recent.Count)
             Assert.Equal("Actualités", recent.Cast(Of Xml.XmlNode)().First(Function(i) i.SelectSingleNode("id").InnerText = "30").SelectSingleNode("group_name").InnerText)
+            Assert.All(recent.Cast(Of Xml.XmlNode)().Where(Function(i) i.SelectSingleNode("feed_id").InnerText <> "1"), Sub(i) Assert.Equal("", i.SelectSingleNode("group_name").InnerText))
         Finally
             server.Stop()
         End Try

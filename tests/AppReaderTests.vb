@@ -103,6 +103,18 @@ Public Class AppReaderTests
     End Sub
 
     <Fact>
+    Public Sub AGroupWithoutFeedsAndFeedsWithoutGroupHaveTheirNodesAndArticles()
+        AddGroupAndFeedsWithoutEachOther()
+        Dim form = SignedIn()
+        Dim tree = form.TreeViewMenu
+        Assert.Equal({"Actualités (12)", "Sciences (4)", "Technologie (23)", "Zoologie", ""}, tree.Nodes(1).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+        Assert.Equal({"Sans Groupe (1)", "Hors Série (1)"}, tree.Nodes(1).Nodes(4).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+        Assert.Equal({"62", "63"}, ArticleIds(Choose(form, tree.Nodes(1).Nodes(4))).OrderBy(Function(t) t))
+        Open(form, "63")
+        Assert.Equal("Hors Série", tree.Nodes(1).Nodes(4).Nodes(1).Text)
+    End Sub
+
+    <Fact>
     Public Sub EachNodeListsItsArticlesAndTheLinksSwitchBetweenUnreadAndAll()
         Dim form = SignedIn()
         Dim tree = form.TreeViewMenu
@@ -198,8 +210,11 @@ Public Class AppReaderTests
     Public Sub RefreshReloadsTheCountersWithTheServersNewArticles()
         Dim form = SignedIn()
         AddItem("61", "1")
+        AddGroupAndFeedsWithoutEachOther()
         form.MenuItemRefresh.PerformClick()
-        Assert.Equal("Tous les articles (40)", form.TreeViewMenu.Nodes(0).Nodes(0).Text)
+        Assert.Equal("Tous les articles (42)", form.TreeViewMenu.Nodes(0).Nodes(0).Text)
+        Assert.Equal({"Actualités (13)", "Sciences (4)", "Technologie (23)", "Zoologie", ""}, form.TreeViewMenu.Nodes(1).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+        Assert.Equal({"Sans Groupe (1)", "Hors Série (1)"}, form.TreeViewMenu.Nodes(1).Nodes(4).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
         Assert.Equal("Le Quotidien (5)", form.TreeViewMenu.Nodes(1).Nodes(0).Nodes(0).Text)
         Assert.Contains("61", ArticleIds(Choose(form, form.TreeViewMenu.Nodes(1).Nodes(0))))
     End Sub

@@ -208,6 +208,10 @@ Public Class Reader
 
                         'Stocker le feed_id pour retrouver le nom et l'URL du flux
                         feed_id = objXmlItem.SelectSingleNode("feed_id").InnerText
+                        feed_name = ""
+                        feed_url = ""
+                        group_id = ""
+                        group_name = ""
 
                         'récupérer l'URL du flux dans le TabGroupesFeeds
                         For iLoop = 0 To UBound(TabGroupesFeeds)
@@ -331,7 +335,7 @@ Public Class Reader
             Next
 
             tabnewnodes = functions.TriAlpha(tabnewnodes)
-            For i = 0 To UBound(tabnewnodes) - 1
+            For i = 0 To UBound(tabnewnodes)
                 newnode = functions.TreeviewGetNodeByPath(TreeViewMenu, "\" & TreeViewMenu.Nodes(1).Tag & "\" & tabnewnodes(i))
                 newnode.Tag = tabnewnodes(i)
                 TreeViewMenu.Refresh()
@@ -356,6 +360,7 @@ Public Class Reader
                 feed_name = node2.SelectSingleNode("title").InnerText
                 feed_id = node2.SelectSingleNode("id").InnerText
                 feed_url = node2.SelectSingleNode("url").InnerText
+                group_name = ""
 
                 TabGroupesFeeds(countFeeds).id = feed_id
                 TabGroupesFeeds(countFeeds).nom = feed_name
@@ -453,7 +458,7 @@ Public Class Reader
             Next
 
             tabnewnodes = functions.TriAlpha(tabnewnodes)
-            For i = 0 To UBound(tabnewnodes) - 1
+            For i = 0 To UBound(tabnewnodes)
                 newnode = functions.TreeviewGetNodeByPath(TreeViewMenu, "\" & TreeViewMenu.Nodes(1).Tag & "\" & tabnewnodes(i))
                 newnode.Tag = tabnewnodes(i)
                 TreeViewMenu.Refresh()
@@ -473,6 +478,7 @@ Public Class Reader
                 feed_name = node2.SelectSingleNode("title").InnerText
                 feed_id = node2.SelectSingleNode("id").InnerText
                 feed_url = node2.SelectSingleNode("url").InnerText
+                group_name = ""
 
                 TabGroupesFeeds(countFeeds).id = feed_id
                 TabGroupesFeeds(countFeeds).nom = feed_name
@@ -888,7 +894,7 @@ Public Class Reader
                 If oNodeSelected.Parent.Tag = TreeViewMenu.Nodes(1).Tag Then
 
 
-                    If InStr(node.SelectSingleNode("group_name").InnerText, oNodeSelected.Tag) > 0 Then
+                    If node.SelectSingleNode("group_name").InnerText = oNodeSelected.Tag Then
                         node_michemise = ObjXml.CreateNode(XmlNodeType.Element, "towork", node.NamespaceURI)
                         node_michemise.InnerText = "1"
                         node.AppendChild(node_michemise)
@@ -904,7 +910,7 @@ Public Class Reader
 
                 Else
 
-                    If InStr(node.SelectSingleNode("feed_name").InnerText, oNodeSelected.Tag) > 0 Then
+                    If node.SelectSingleNode("feed_name").InnerText = oNodeSelected.Tag Then
                         node_michemise = ObjXml.CreateNode(XmlNodeType.Element, "towork", node.NamespaceURI)
                         node_michemise.InnerText = "1"
                         node.AppendChild(node_michemise)
@@ -1537,7 +1543,7 @@ Public Class Reader
                         End If
 
                         'rechercher le noeud parent Groupe
-                        If Not oNodeFlux.Parent.Parent Is Nothing Then
+                        If Not oNodeFlux.Parent.Parent Is Nothing AndAlso oNodeFlux.Parent.Tag <> "" Then
 
 
                             Dim oNodeGroup As TreeNode = oNodeFlux.Parent
@@ -1667,7 +1673,7 @@ Public Class Reader
                         End If
 
                         'rechercher le noeud parent Groupe
-                        If Not oNodeFlux.Parent.Parent Is Nothing Then
+                        If Not oNodeFlux.Parent.Parent Is Nothing AndAlso oNodeFlux.Parent.Tag <> "" Then
                             Dim oNodeGroup As TreeNode = oNodeFlux.Parent
                             Dim NodeGroupText As String = oNodeGroup.Text
 

@@ -33,7 +33,7 @@ Public Class functions
             End If
             hwrs.Close()
         Catch ex As Exception
-            responseData = "An error occurred: " & ex.Message
+            responseData = ""
         End Try
         Return responseData
     End Function
@@ -162,6 +162,10 @@ Public Class functions
         Try
             For Each element As XmlNode In nodeElt
                 Dim elt_item_feed_id As String = element.SelectSingleNode("feed_id").InnerText
+                feed_name = ""
+                feed_url = ""
+                feed_current_group_id = ""
+                feed_current_group_name = ""
                 For j = 0 To UBound(Reader.TabGroupesFeeds)
                     If Reader.TabGroupesFeeds(j).id = elt_item_feed_id Then
                         feed_name = Reader.TabGroupesFeeds(j).nom
@@ -230,10 +234,10 @@ Public Class functions
     End Function
 
     Public Shared Function TreeviewGetNodeByPath(ByVal treeView As TreeView, ByVal path As String) As TreeNode
-        'chemin "\noeud\sous-noeud" par tag ou texte ; les noeuds absents sont ajoutés
+        'chemin "\noeud\sous-noeud" par tag ou texte ; les noeuds absents sont ajoutés (un nom vide aussi)
         Dim element As TreeNode = Nothing
         Dim nodes As TreeNodeCollection = treeView.Nodes
-        For Each part As String In path.Split("\"c).Where(Function(p) p <> "")
+        For Each part As String In path.TrimStart("\"c).Split("\"c)
             element = nodes.Cast(Of TreeNode)().FirstOrDefault(Function(n) n.Tag = part Or n.Text = part)
             If element Is Nothing Then
                 element = nodes.Add(part)
@@ -286,11 +290,9 @@ Public Class functions
     Public Shared Function UnixTimestampToDateTime(ByVal UnixTimeStamp As Long) As DateTime
         'Une fonction rapide pour convertir des timestamps UNIX vers .NET DateTime.
         'Unix timestamps sont la quantite de secondes ecoulées depuis le 1er janvier 1970 UTC minuit. Le resultat est converti en heure locale.
-        Dim CurZone As TimeZone = TimeZone.CurrentTimeZone
-        Dim CurTimeOffset As TimeSpan = CurZone.GetUtcOffset(DateTime.Now)
-        Dim CurZoneBaseDatetime As New DateTime(1970, 1, 1, 0, 0, 0)
+        Dim CurZoneBaseDatetime As New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)
         Dim DT As DateTime = CurZoneBaseDatetime
-        Return DT.AddSeconds(UnixTimeStamp + CurTimeOffset.TotalSeconds)
+        Return DT.AddSeconds(UnixTimeStamp).ToLocalTime()
     End Function
 
     Public Shared Function dateToTimestamp(ByVal dt As DateTime) As Long
