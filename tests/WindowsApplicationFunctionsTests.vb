@@ -59,4 +59,15 @@ Public Class WindowsApplicationFunctionsTests
             server.Stop()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub AtomToRssConvertWritesEachEntryWithItsOwnLabelAndAuthor()
+        Dim atom As New Xml.XmlDocument()
+        atom.LoadXml("<feed xmlns='http://www.w3.org/2005/Atom' xmlns:gr='http://www.google.com/schemas/reader/atom/'><title>F</title>" &
+                     "<entry gr:crawl-timestamp-msec='1000'><id>1</id><title>A</title><link rel='alternate' href='http://a.example/1'/><category term='user/1/label/Tech' label='Tech'/><author><name>Ann</name></author></entry>" &
+                     "<entry gr:crawl-timestamp-msec='2000'><id>2</id><title>B</title><link rel='alternate' href='http://a.example/2'/></entry></feed>")
+        Dim entries = functions.AtomToRssConvert(atom).SelectNodes("//entry")
+        Assert.Equal({"Tech", ""}, entries.Cast(Of Xml.XmlNode)().Select(Function(e) e.SelectSingleNode("label").InnerText))
+        Assert.Equal({"Ann", ""}, entries.Cast(Of Xml.XmlNode)().Select(Function(e) e.SelectSingleNode("author").InnerText))
+    End Sub
 End Class

@@ -168,6 +168,13 @@ Partial Public Class functions
 
 
             For i As Integer = 0 To atomEntries.Count - 1
+                id = String.Empty
+                title = String.Empty
+                site = String.Empty
+                source = String.Empty
+                author = String.Empty
+                pubDate = String.Empty
+                entryLabel = String.Empty
                 ' The attribute is looked up by its qualified name, so the feed must use the gr
                 ' prefix. If it is missing, InnerText throws and the conversion ends.
                 pubDateAdded = atomEntries(i).Attributes("gr:crawl-timestamp-msec").InnerText
@@ -209,7 +216,7 @@ Partial Public Class functions
                 Try
                     ' If no node matches, the Attributes access throws and the first atom:link is
                     ' used instead. With no link at all, the fallback throws too.
-                    link = atomEntries(i).SelectSingleNode("atom:link[@rel= alternate ]", namespaceMgr).Attributes("href").InnerText
+                    link = atomEntries(i).SelectSingleNode("atom:link[@rel='alternate']", namespaceMgr).Attributes("href").InnerText
                 Catch ex As Exception
                     link = atomEntries(i).SelectSingleNode("atom:link", namespaceMgr).Attributes("href").InnerText
                 End Try
