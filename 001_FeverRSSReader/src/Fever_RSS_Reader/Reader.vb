@@ -944,7 +944,7 @@ Public Class Reader
 
                     iPubDate = functions.UnixTimestampToDateTime(CLng(node.SelectSingleNode("created_on_time").InnerText)).ToString("f")
 
-                    htmlStyle = "<style type=""text/css"">body {margin: 10px 20px 10px 20px; background-color: #f7f2e6; font-family: Segoe UI, Georgia, Times, serif;font-size: 11px;} a, a:visited, a:active {color: #665733;} h1 {font-family: Segoe UI, Helvetica, Arial, sans-serif; font-size: 16px; line-height: 1.5;} div.subtitle {font-family: Segoe UI, Helvetica, Arial, sans-serif;font-size: 11px; font-color: lightgrey; font-weight: bold}Multilist.title {border:1px solid lightgrey; background-color: floralwhite; border-spacing: 10px; width:100%;}</style>"
+                    htmlStyle = "<style type=""text/css"">body {margin: 10px 20px 10px 20px; background-color: #f7f2e6; font-family: Segoe UI, Georgia, Times, serif;font-size: 11px;} a, a:visited, a:active {color: #665733;} h1 {font-family: Segoe UI, Helvetica, Arial, sans-serif; font-size: 16px; line-height: 1.5;} div.subtitle {font-family: Segoe UI, Helvetica, Arial, sans-serif;font-size: 11px; font-color: lightgrey; font-weight: bold}table.title {border:1px solid lightgrey; background-color: floralwhite; border-spacing: 10px; width:100%;}</style>"
                     htmlbeforecontent = "<html>" & htmlStyle & "<body><table class=""title""><tr><td><h1><a href=""http://www.instapaper.com/m?u=" _
                         & System.Net.WebUtility.HtmlEncode(node.SelectSingleNode("url").InnerText) & """>" & System.Net.WebUtility.HtmlEncode(node.SelectSingleNode("title").InnerText) & "</a></h1>" _
                         & "<div class=""subtitle"">" & System.Net.WebUtility.HtmlEncode(node.SelectSingleNode("feed_name").InnerText) & "<br/><i>" & System.Net.WebUtility.HtmlEncode(iPubDate) & "</i></div></td></tr></table><br/>"
@@ -1066,11 +1066,11 @@ Public Class Reader
 
 
         'supprimer toutes les lignes de la liste
-        Multilist.BeginUpdate()
+        MultiList.BeginUpdate()
         MultiList.Clear()
 
         column1 = New Models.ImageColumn("", 20)
-        column2 = New Models.TextColumn("", Multilist.Width - 45)
+        column2 = New Models.TextColumn("", MultiList.Width - 45)
 
         MultiList.ColumnModel = New Models.ColumnModel(New Models.Column() {column1, column2})
 
@@ -1164,7 +1164,7 @@ Public Class Reader
         MultiList.Clear()
 
         column1 = New Models.ImageColumn("", 20)
-        column2 = New Models.TextColumn("", Multilist.Width - 45)
+        column2 = New Models.TextColumn("", MultiList.Width - 45)
 
         MultiList.ColumnModel = New Models.ColumnModel(New Models.Column() {column1, column2})
 
