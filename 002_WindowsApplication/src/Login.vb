@@ -78,16 +78,16 @@ Public Class Login
     End Sub
 
     Private Sub mail_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles mail.KeyPress
-        Select Case Asc(e.KeyChar)
-            Case 13 ' return
+        Select Case e.KeyChar
+            Case ControlChars.Cr ' return
                 e.Handled = True ' tell Windows you've handled it
                 password.Focus()
         End Select
     End Sub
 
     Private Sub password_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles password.KeyPress
-        Select Case Asc(e.KeyChar)
-            Case 13
+        Select Case e.KeyChar
+            Case ControlChars.Cr
                 e.Handled = True
                 ' Enter submits even when the button was disabled. An empty address still fails
                 ' EmailValide.

@@ -97,14 +97,14 @@ Public Class Login
     End Sub
 
     Private Sub mail_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles mail.KeyPress
-        If Asc(e.KeyChar) = 13 Then
+        If e.KeyChar = ControlChars.Cr Then
             e.Handled = True
             password.Focus()
         End If
     End Sub
 
     Private Sub password_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles password.KeyPress
-        If Asc(e.KeyChar) = 13 Then
+        If e.KeyChar = ControlChars.Cr Then
             e.Handled = True
             submit.Enabled = True
             submit_Click(password, EventArgs.Empty)

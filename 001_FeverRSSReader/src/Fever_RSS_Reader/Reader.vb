@@ -1321,19 +1321,19 @@ Public Class Reader
 
     Private Sub MultiList_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MultiList.KeyDown
         'Saisie du raccourci pour ouvrir dans Instapaper
-        If WebKitBrowser.AccessibleDescription <> "" And e.KeyValue = 73 Then
+        If WebKitBrowser.AccessibleDescription <> "" And e.KeyCode = Keys.I Then
             WebKitBrowser.Navigate("http://www.instapaper.com/m?u=" & WebKitBrowser.AccessibleDescription)
         End If
 
-        If WebKitBrowser.AccessibleDescription <> "" And e.KeyValue = 76 Then
+        If WebKitBrowser.AccessibleDescription <> "" And e.KeyCode = Keys.L Then
             LinkLabelReadStatus_LinkClicked(sender, Nothing)
         End If
 
-        If WebKitBrowser.AccessibleDescription <> "" And e.KeyValue = 82 Then
+        If WebKitBrowser.AccessibleDescription <> "" And e.KeyCode = Keys.R Then
             LinkLabelReadability_LinkClicked(sender, Nothing)
         End If
 
-        If WebKitBrowser.AccessibleDescription <> "" And e.KeyValue = 83 Then
+        If WebKitBrowser.AccessibleDescription <> "" And e.KeyCode = Keys.S Then
             LinkLabelStar_LinkClicked(sender, Nothing)
         End If
     End Sub

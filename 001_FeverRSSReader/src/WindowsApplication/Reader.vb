@@ -1787,19 +1787,19 @@ Public Class Reader
         End If
     End Sub
     Private Sub ListView_KeyDown(sender As Object, e As KeyEventArgs) Handles ListView.KeyDown
-        If WebBrowser.AccessibleDescription <> "" And e.KeyValue = 120 Then
+        If WebBrowser.AccessibleDescription <> "" And e.KeyCode = Keys.F9 Then
             ' F9 = Browser 
             WebBrowser.Navigate("http://www.instapaper.com/m?u=" & HttpUtility.UrlEncode(WebBrowser.AccessibleDescription))
         End If
-        If WebBrowser.AccessibleDescription <> "" And e.KeyValue = 121 Then
+        If WebBrowser.AccessibleDescription <> "" And e.KeyCode = Keys.F10 Then
             ' F10 = Mark
             LinkLabelReadStatus_LinkClicked(sender, Nothing)
         End If
-        If WebBrowser.AccessibleDescription <> "" And e.KeyValue = 122 Then
+        If WebBrowser.AccessibleDescription <> "" And e.KeyCode = Keys.F11 Then
             ' F11 = saved
             LinkLabelStar_LinkClicked(sender, Nothing)
         End If
-        If WebBrowser.AccessibleDescription <> "" And e.KeyValue = 123 Then
+        If WebBrowser.AccessibleDescription <> "" And e.KeyCode = Keys.F12 Then
             ' F12 = readbality
             LinkLabelReadability_LinkClicked(sender, Nothing)
         End If
