@@ -139,8 +139,8 @@ Public Class Reader
 
     Private Sub logout_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles logout.LinkClicked
 
-        Dim DEmail As New IO.FileInfo(IO.Path.Combine("ressources", "reader-user.xml"))
-        DEmail.Delete()
+        Dim userFile As New IO.FileInfo(IO.Path.Combine("ressources", "reader-user.xml"))
+        userFile.Delete()
         Login.Show()
         Me.Close()
 
@@ -853,7 +853,7 @@ Public Class Reader
         Dim htmlWebkit As String
         Dim iLoop As Integer
         Dim model As Models.TableModel
-        Dim node, node_michemise As XmlNode
+        Dim node, node_towork As XmlNode
         Dim nodeListaction As XmlNodeList
         Dim nodeListdisplay As XmlNodeList
         Dim iFeedName As String
@@ -895,31 +895,31 @@ Public Class Reader
 
 
                     If node.SelectSingleNode("group_name").InnerText = oNodeSelected.Tag Then
-                        node_michemise = ObjXml.CreateNode(XmlNodeType.Element, "towork", node.NamespaceURI)
-                        node_michemise.InnerText = "1"
-                        node.AppendChild(node_michemise)
+                        node_towork = ObjXml.CreateNode(XmlNodeType.Element, "towork", node.NamespaceURI)
+                        node_towork.InnerText = "1"
+                        node.AppendChild(node_towork)
 
                         iLoop = iLoop + 1
 
                     Else
-                        node_michemise = ObjXml.CreateNode(XmlNodeType.Element, "towork", node.NamespaceURI)
-                        node_michemise.InnerText = "0"
-                        node.AppendChild(node_michemise)
+                        node_towork = ObjXml.CreateNode(XmlNodeType.Element, "towork", node.NamespaceURI)
+                        node_towork.InnerText = "0"
+                        node.AppendChild(node_towork)
 
                     End If
 
                 Else
 
                     If node.SelectSingleNode("feed_name").InnerText = oNodeSelected.Tag Then
-                        node_michemise = ObjXml.CreateNode(XmlNodeType.Element, "towork", node.NamespaceURI)
-                        node_michemise.InnerText = "1"
-                        node.AppendChild(node_michemise)
+                        node_towork = ObjXml.CreateNode(XmlNodeType.Element, "towork", node.NamespaceURI)
+                        node_towork.InnerText = "1"
+                        node.AppendChild(node_towork)
 
                         iLoop = iLoop + 1
                     Else
-                        node_michemise = ObjXml.CreateNode(XmlNodeType.Element, "towork", node.NamespaceURI)
-                        node_michemise.InnerText = "0"
-                        node.AppendChild(node_michemise)
+                        node_towork = ObjXml.CreateNode(XmlNodeType.Element, "towork", node.NamespaceURI)
+                        node_towork.InnerText = "0"
+                        node.AppendChild(node_towork)
                     End If
                 End If
             Next
@@ -935,9 +935,9 @@ Public Class Reader
             Try
                 If towork_old = "0" Then
 
-                    node_michemise = node.SelectSingleNode("towork")
-                    noWork = node_michemise.InnerText
-                    node.RemoveChild(node_michemise)
+                    node_towork = node.SelectSingleNode("towork")
+                    noWork = node_towork.InnerText
+                    node.RemoveChild(node_towork)
                 End If
 
                 If (towork_old = "1") Or (towork_old = "0" And noWork = "1") Then

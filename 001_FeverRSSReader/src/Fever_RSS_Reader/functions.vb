@@ -55,10 +55,10 @@ Public Class functions
         Dim hashcode As String = Fever_RSS_Reader.functions.MD5(mail & ":" & password)
         Dim response As String
         response = Fever_RSS_Reader.functions.WRequest(server & "/", "POST", "api&api_key=" & hashcode)
-        Dim listOT As String = "[" & response & "]"
+        Dim jsondata As String = "[" & response & "]"
         Dim ret As String
         Try
-            ret = JArray.Parse(listOT)(0)("auth").ToString
+            ret = JArray.Parse(jsondata)(0)("auth").ToString
         Catch ex As Exception
             Return "KO"
         End Try

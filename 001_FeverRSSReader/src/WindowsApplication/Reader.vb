@@ -1168,10 +1168,8 @@ Public Class Reader
             MessageBox.Show(My.Resources._code_error_while_updating_entry_status & " " & ex.Message)
         End Try
     End Sub
-    Private Sub Treeview_NodeClick(sender As Object, e As TreeNode)
-        Dim testNode As TreeNode
-        testNode = e
-        Select Case testNode.Tag
+    Private Sub Treeview_NodeClick(sender As Object, clickedNode As TreeNode)
+        Select Case clickedNode.Tag
             Case TreeViewMenu.Nodes(0).Tag
             Case TreeViewMenu.Nodes(0).Nodes(0).Tag
                 'All subcriptions
@@ -1182,10 +1180,10 @@ Public Class Reader
                 Select Case LinkLabelAll.Font.Bold
                     Case "true"
                         ' View all items
-                        DoList(ArrReadingList(2).xml, testNode)
+                        DoList(ArrReadingList(2).xml, clickedNode)
                     Case "false"
                         ' View only unread items
-                        DoList(ArrReadingList(1).xml, testNode)
+                        DoList(ArrReadingList(1).xml, clickedNode)
                 End Select
                 Exit Sub
             Case TreeViewMenu.Nodes(0).Nodes(1).Tag
@@ -1193,21 +1191,21 @@ Public Class Reader
                 DoWaitRefresh()
                 LinkLabelAll.Enabled = False
                 LinkLabelUnread.Enabled = False
-                DoList(ArrReadingList(3).xml, testNode)
+                DoList(ArrReadingList(3).xml, clickedNode)
             Case TreeViewMenu.Nodes(0).Nodes(2).Tag
                 ' Get all items for the duration for Hotlinks
                 CollapseNodeFlux()
                 DoWaitRefresh()
                 LinkLabelAll.Enabled = False
                 LinkLabelUnread.Enabled = False
-                DoList(ArrReadingList(4).xml, testNode)
+                DoList(ArrReadingList(4).xml, clickedNode)
             Case TreeViewMenu.Nodes(1).Tag
                 CollapseNodeFlux()
                 Exit Sub
             Case Else
-                If testNode.Parent.IsExpanded And testNode.Parent.Tag <> TreeViewMenu.Nodes(1).Tag Then
+                If clickedNode.Parent.IsExpanded And clickedNode.Parent.Tag <> TreeViewMenu.Nodes(1).Tag Then
                     ' Registre list of older expanded feed to collapse on the fly
-                    oNodeSelected = e
+                    oNodeSelected = clickedNode
                 End If
                 LinkLabelAll.Enabled = True
                 LinkLabelUnread.Enabled = True
@@ -1215,10 +1213,10 @@ Public Class Reader
                 Select Case LinkLabelAll.Font.Bold
                     Case "true"
                         ' Get all items
-                        DoList(ArrReadingList(2).xml, testNode)
+                        DoList(ArrReadingList(2).xml, clickedNode)
                     Case "false"
                         'Get unread items
-                        DoList(ArrReadingList(1).xml, testNode)
+                        DoList(ArrReadingList(1).xml, clickedNode)
                 End Select
         End Select
     End Sub
@@ -1232,9 +1230,9 @@ Public Class Reader
         Dim colorOdd As Color
         Dim colorEven As Color
         Dim countitem As Integer
-        Dim nodetest As XmlNodeList
-        Dim onetest As XmlNode
-        Dim testvalue As Integer
+        Dim linkItemNodes As XmlNodeList
+        Dim linkItemNode As XmlNode
+        Dim isSaved As Integer
         Dim feedname As String
         Dim htmlwebbrowser As String
         Dim htmlcontent As String
@@ -1345,32 +1343,32 @@ Public Class Reader
 
                     End With
                     cntxml = cntxml + 1
-                    nodetest = nodeitem.SelectNodes("item")
-                    For Each onetest In nodetest
-                        dtCreatedDate = functions.TimestampToDateTime(onetest.SelectSingleNode("created_on_time").InnerText)
-                        TitleString = functions.ReplaceHtmlEntities(onetest.SelectSingleNode("title").InnerText)
-                        htmlbeforecontent = "<html>" & htmlStyle & "<body><table class=""title""><tr><td><h1><a href=""http://www.instapaper.com/m?u=" & HttpUtility.HtmlAttributeEncode(onetest.SelectSingleNode("url").InnerText) & """>" & HttpUtility.HtmlEncode(TitleString) & "</a></h1><div class=""subtitle"">" & HttpUtility.HtmlEncode(onetest.SelectSingleNode("feed_name").InnerText) & "<br/><i>" & HttpUtility.HtmlEncode(dtCreatedDate.ToString("f")) & "</i></div></td></tr></table><br/>"
-                        htmlcontent = "<div>" & onetest.SelectSingleNode("html").InnerText & "</div>"
+                    linkItemNodes = nodeitem.SelectNodes("item")
+                    For Each linkItemNode In linkItemNodes
+                        dtCreatedDate = functions.TimestampToDateTime(linkItemNode.SelectSingleNode("created_on_time").InnerText)
+                        TitleString = functions.ReplaceHtmlEntities(linkItemNode.SelectSingleNode("title").InnerText)
+                        htmlbeforecontent = "<html>" & htmlStyle & "<body><table class=""title""><tr><td><h1><a href=""http://www.instapaper.com/m?u=" & HttpUtility.HtmlAttributeEncode(linkItemNode.SelectSingleNode("url").InnerText) & """>" & HttpUtility.HtmlEncode(TitleString) & "</a></h1><div class=""subtitle"">" & HttpUtility.HtmlEncode(linkItemNode.SelectSingleNode("feed_name").InnerText) & "<br/><i>" & HttpUtility.HtmlEncode(dtCreatedDate.ToString("f")) & "</i></div></td></tr></table><br/>"
+                        htmlcontent = "<div>" & linkItemNode.SelectSingleNode("html").InnerText & "</div>"
                         htmlaftercontent = "</body></html>"
                         htmlwebbrowser = htmlbeforecontent & htmlcontent & htmlaftercontent
 
                         With ArrHotLinksListItems(cnthotitems)
-                            .id = onetest.SelectSingleNode("id").InnerText
-                            .feed_id = onetest.SelectSingleNode("feed_id").InnerText
+                            .id = linkItemNode.SelectSingleNode("id").InnerText
+                            .feed_id = linkItemNode.SelectSingleNode("feed_id").InnerText
                             .title = TitleString
-                            .author = onetest.SelectSingleNode("author").InnerText
-                            .html = onetest.SelectSingleNode("html").InnerText
+                            .author = linkItemNode.SelectSingleNode("author").InnerText
+                            .html = linkItemNode.SelectSingleNode("html").InnerText
                             .htmlwebbrowser = htmlwebbrowser
                             .htmlbeforecontent = htmlbeforecontent
                             .htmlcontent = htmlcontent
                             .htmlaftercontent = htmlaftercontent
-                            .url = onetest.SelectSingleNode("url").InnerText
-                            .is_saved = onetest.SelectSingleNode("is_saved").InnerText
-                            .is_read = onetest.SelectSingleNode("is_read").InnerText
-                            .created_on_time = onetest.SelectSingleNode("created_on_time").InnerText
-                            .feed_name = onetest.SelectSingleNode("feed_name").InnerText
-                            .group_id = onetest.SelectSingleNode("group_id").InnerText
-                            .group_name = onetest.SelectSingleNode("group_name").InnerText
+                            .url = linkItemNode.SelectSingleNode("url").InnerText
+                            .is_saved = linkItemNode.SelectSingleNode("is_saved").InnerText
+                            .is_read = linkItemNode.SelectSingleNode("is_read").InnerText
+                            .created_on_time = linkItemNode.SelectSingleNode("created_on_time").InnerText
+                            .feed_name = linkItemNode.SelectSingleNode("feed_name").InnerText
+                            .group_id = linkItemNode.SelectSingleNode("group_id").InnerText
+                            .group_name = linkItemNode.SelectSingleNode("group_name").InnerText
                         End With
                         cnthotitems = cnthotitems + 1
                     Next
@@ -1408,7 +1406,7 @@ Public Class Reader
                 Else
                     For cntnode = 0 To UBound(ArrFeedsGroup)
                         If ArrFeedsGroup(cntnode).id = ArrHotLinksList(cntxml).feed_id Then
-                            testvalue = 0
+                            isSaved = 0
                             feedname = ArrFeedsGroup(cntnode).name
                             With ArrReadingList(3).xml
                                 Dim checknode As XmlNodeList
@@ -1417,7 +1415,7 @@ Public Class Reader
                                 checknode = .DocumentElement.SelectNodes("items/item")
                                 For Each checkitem In checknode
                                     If checkitem.SelectSingleNode("id").InnerText = ArrHotLinksList(cntxml).item_id Then
-                                        testvalue = 1
+                                        isSaved = 1
                                         Exit For
                                     End If
                                 Next
@@ -1450,7 +1448,7 @@ Public Class Reader
                     '
                     ' Set or not star image
                     '
-                    If testvalue = 1 Then .ImageIndex = 0
+                    If isSaved = 1 Then .ImageIndex = 0
 
                 End With
                 '
@@ -1469,7 +1467,7 @@ Public Class Reader
                 End If
                 For item_tmp = 0 To iteminside
                     For counter = 0 To UBound(ArrHotLinksListItems)
-                        testvalue = 0
+                        isSaved = 0
 
                         If listoflinkItems(item_tmp) = ArrHotLinksListItems(counter).id Then
 
@@ -1480,7 +1478,7 @@ Public Class Reader
                                 checknode = .DocumentElement.SelectNodes("items/item")
                                 For Each checkitem In checknode
                                     If checkitem.SelectSingleNode("id").InnerText = ArrHotLinksListItems(counter).id Then
-                                        testvalue = 1
+                                        isSaved = 1
                                         Exit For
                                     End If
                                 Next
@@ -1505,7 +1503,7 @@ Public Class Reader
 
                                 .SubItems.Add(feedname)
 
-                                If testvalue = 1 Then .ImageIndex = 0 ' show star
+                                If isSaved = 1 Then .ImageIndex = 0 ' show star
 
                             End With
                             Exit For
@@ -1580,7 +1578,7 @@ Public Class Reader
             colorDate = Color.AliceBlue
             colorEven = Color.GhostWhite
             For cntitems = UBound(ArrReadingListItems) To 0 Step -1
-                testvalue = 0
+                isSaved = 0
                 feedname = ArrReadingListItems(cntitems).feed_name
                 dtCreatedDate = functions.TimestampToDateTime(ArrReadingListItems(cntitems).created_on_time)
 
@@ -1603,7 +1601,7 @@ Public Class Reader
                 End If
 
                 If oNodeSelected.Tag = TreeViewMenu.Nodes(0).Nodes(1).Tag Then
-                    testvalue = 1
+                    isSaved = 1
                 Else
                     ' test item already saved by user
                     With ArrReadingList(3).xml
@@ -1612,7 +1610,7 @@ Public Class Reader
                         checknode = .DocumentElement.SelectNodes("items/item")
                         For Each checkitem In checknode
                             If checkitem.SelectSingleNode("id").InnerText = ArrReadingListItems(cntitems).id Then
-                                testvalue = 1
+                                isSaved = 1
                                 Exit For
                             End If
                         Next
@@ -1634,7 +1632,7 @@ Public Class Reader
                     Else
                         .Font = New Font(ListView.Font.Name, ListView.Font.Size, FontStyle.Regular)
                     End If
-                    If testvalue = 1 Then .ImageIndex = 0 ' show star
+                    If isSaved = 1 Then .ImageIndex = 0 ' show star
                     .SubItems.Add(dtCreatedDate.ToString("t") & " - " & feedname)
 
                 End With
@@ -1810,12 +1808,12 @@ Public Class Reader
         LabelChoix.Text = My.Resources._code_loading_page & "..."
 
         Dim reply As String
-        Dim instapaper_subtitle As String
-        Dim instapaper_content As String
+        Dim readability_subtitle As String
+        Dim readability_content As String
 
-        Dim instapaper_domain As String
-        Dim instapaper_date As String
-        Dim instapaper_title As String
+        Dim readability_domain As String
+        Dim readability_date As String
+        Dim readability_title As String
         Dim cntitems As Integer
         reply = functions.WRequest(My.Settings.ReadabilityURL, "GET", "url=" & HttpUtility.UrlEncode(WebBrowser.AccessibleDescription) & "&token=" & My.Resources.readabilty_token)
         Try
@@ -1824,22 +1822,22 @@ Public Class Reader
             Dim dict As Dictionary(Of String, String) = serializer.Deserialize(Of Dictionary(Of String, String))(reply)
 
             'Find the content data of the webpage
-            instapaper_content = dict("content").ToString
+            readability_content = dict("content").ToString
 
             ' Insert the readable content into the page and send the code back to the webbrowser
             If TreeViewMenu.SelectedNode.Tag = TreeViewMenu.Nodes(0).Nodes(2).Tag Then
                 If InStr(ListView.SelectedItems(0).Tag, "-1") = 1 Then
-                    instapaper_title = dict("title").ToString
-                    instapaper_domain = dict("domain").ToString
-                    instapaper_date = dict("date_published").ToString
-                    instapaper_subtitle = "<body><table class=""title""><tr><td><h1><a href=""http://www.instapaper.com/m?u=" & HttpUtility.HtmlAttributeEncode(WebBrowser.AccessibleDescription) & """>" & HttpUtility.HtmlEncode(instapaper_title) & "</a></h1><div class=""subtitle"">" & HttpUtility.HtmlEncode(instapaper_domain) & "<br/><i>" & HttpUtility.HtmlEncode(instapaper_date) & "</i></div></td></tr></table><br/>"
-                    WebBrowser.DocumentText = htmlStyle & instapaper_subtitle & instapaper_content
+                    readability_title = dict("title").ToString
+                    readability_domain = dict("domain").ToString
+                    readability_date = dict("date_published").ToString
+                    readability_subtitle = "<body><table class=""title""><tr><td><h1><a href=""http://www.instapaper.com/m?u=" & HttpUtility.HtmlAttributeEncode(WebBrowser.AccessibleDescription) & """>" & HttpUtility.HtmlEncode(readability_title) & "</a></h1><div class=""subtitle"">" & HttpUtility.HtmlEncode(readability_domain) & "<br/><i>" & HttpUtility.HtmlEncode(readability_date) & "</i></div></td></tr></table><br/>"
+                    WebBrowser.DocumentText = htmlStyle & readability_subtitle & readability_content
 
                 Else
                     For cntitems = 0 To UBound(ArrHotLinksListItems)
                         If ArrHotLinksListItems(cntitems).url = WebBrowser.AccessibleDescription Then
 
-                            WebBrowser.DocumentText = ArrHotLinksListItems(cntitems).htmlbeforecontent & instapaper_content & ArrHotLinksListItems(cntitems).htmlaftercontent
+                            WebBrowser.DocumentText = ArrHotLinksListItems(cntitems).htmlbeforecontent & readability_content & ArrHotLinksListItems(cntitems).htmlaftercontent
                             Exit For
                         End If
                     Next
@@ -1848,7 +1846,7 @@ Public Class Reader
                 For cntitems = 0 To UBound(ArrReadingListItems)
                     If ArrReadingListItems(cntitems).url = WebBrowser.AccessibleDescription Then
 
-                        WebBrowser.DocumentText = ArrReadingListItems(cntitems).htmlbeforecontent & instapaper_content & ArrReadingListItems(cntitems).htmlaftercontent
+                        WebBrowser.DocumentText = ArrReadingListItems(cntitems).htmlbeforecontent & readability_content & ArrReadingListItems(cntitems).htmlaftercontent
                         Exit For
                     End If
                 Next
@@ -1881,7 +1879,7 @@ Public Class Reader
         '
         'Get readable item with readablity lib
         Dim reply As String
-        Dim instapaper_content As String
+        Dim readability_content As String
         reply = functions.WRequest(My.Settings.ReadabilityURL, "GET", "url=" & HttpUtility.UrlEncode(WebBrowser.AccessibleDescription) & "&token=" & My.Resources.readabilty_token)
         Try
             ' Here we decode the json answer into a Dictionary
@@ -1889,8 +1887,8 @@ Public Class Reader
             Dim dict As Dictionary(Of String, String) = serializer.Deserialize(Of Dictionary(Of String, String))(reply)
 
             'Find the content data of the webpage
-            instapaper_content = dict("content").ToString
-            Process.Start("mailto:?subject=" & WebBrowser.Tag & "&body=" & System.Web.HttpUtility.UrlEncode(instapaper_content))
+            readability_content = dict("content").ToString
+            Process.Start("mailto:?subject=" & WebBrowser.Tag & "&body=" & System.Web.HttpUtility.UrlEncode(readability_content))
         Catch ex As Exception
             MsgBox(My.Resources._code_unable_to_parse_article & " : " & reply)
         End Try
