@@ -844,7 +844,7 @@ Public Class Reader
 
     Private Sub DoList(ByVal ObjXml As XmlDocument, ByVal oNodeSelected As System.Windows.Forms.TreeNode)
         Dim tabFeedCell(,), tabFeedCellDate(,) As Models.Cell
-        Dim cellEmpty, cell_col1, cell_col2 As Cell
+        Dim cell_col1, cell_col2 As Cell
         Dim column1 As Models.ImageColumn
         Dim column2 As Models.TextColumn
         Dim htmlbeforecontent As String
@@ -868,11 +868,9 @@ Public Class Reader
         Dim elementvalues, elementvaluesdate As Models.Cell
 
         cell_col1 = New Models.Cell()
-        cellEmpty = New Models.Cell()
         row_content = New Models.Row()
         row_sub = New Models.Row()
         tabDate = Nothing
-        Dim iDatePublicationPrevious As String = ""
         Dim SelectedIndex As String = "0"
         Dim towork_old As String = "0"
         Dim noWork As String = "0"
@@ -1060,8 +1058,6 @@ Public Class Reader
             tabDate(iLoop) = iPubDate
 
             MultiList.Refresh()
-
-            iDatePublicationPrevious = iPubDate
         Next
 
 
@@ -1148,11 +1144,10 @@ Public Class Reader
         Dim column1 As Models.ImageColumn
         Dim column2 As Models.TextColumn
         Dim model As Models.TableModel
-        Dim row_content, row_estimatedtime As Models.Row
+        Dim row_content As Models.Row
         Dim cell_col2 As Cell
 
         row_content = New Models.Row()
-        row_estimatedtime = New Models.Row()
         cell_col2 = New Models.Cell
         With cell_col2
             .WordWrap = True
@@ -1570,9 +1565,9 @@ Public Class Reader
 
 
                         'retirer 1 à la valeur puisqu'on change le statut de l'article = 1
-                        TabListeLecture(Index).nbunread = CDbl(objCount) - CType(1, Double)
+                        TabListeLecture(Index).nbunread = CDbl(objCount) - 1
 
-                        Dim countunread As String = CDbl(objCount) - CType(1, Double)
+                        Dim countunread As String = CDbl(objCount) - 1
                         If CDbl(countunread) = 0 Then
                             notifyicon.BalloonTipText = "Aucun article non lu"
                             notifyicon.Text = "Aucun article non lu"
@@ -1700,9 +1695,9 @@ Public Class Reader
                         End If
 
                         'ajouter 1 à la valeur puisqu'on change le statut de l'article = 0
-                        TabListeLecture(Index).nbunread = CDbl(objCount) + CType(1, Double)
+                        TabListeLecture(Index).nbunread = CDbl(objCount) + 1
 
-                        Dim countunread As String = CDbl(objCount) + CType(1, Double)
+                        Dim countunread As String = CDbl(objCount) + 1
                         If CDbl(countunread) = 1 Then
                             notifyicon.BalloonTipText = " 1 article non lu"
                             notifyicon.Text = " 1 article non lu"
@@ -1761,7 +1756,7 @@ Public Class Reader
                     End If
 
 
-                    TabListeLecture(3).nbunread = CDbl(CAF) + CType(1, Double)
+                    TabListeLecture(3).nbunread = CDbl(CAF) + 1
 
                     'mise à jour du statut saved dans les autres xml de la liste de lecture
 
@@ -1798,7 +1793,7 @@ Public Class Reader
                     Else
                         TreeViewMenu.Nodes(0).Nodes(1).Text = TreeViewMenu.Nodes(0).Nodes(1).Tag & " (" & CAF - 1 & ")"
                     End If
-                    TabListeLecture(3).nbunread = CDbl(CAF) - CType(1, Double)
+                    TabListeLecture(3).nbunread = CDbl(CAF) - 1
 
                     objXml = TabListeLecture(3).xml.DocumentElement.SelectNodes("items/item")
 

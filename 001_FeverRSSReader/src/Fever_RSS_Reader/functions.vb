@@ -47,14 +47,13 @@ Public Class functions
         For Each b In hash
             stringBuilder.Append(b.ToString("x2").ToLower())
         Next
-        Dim rethash As String = stringBuilder.ToString()
-        Return rethash
+        Return stringBuilder.ToString()
     End Function
 
     Public Shared Function DoLogin(ByVal server As String, ByVal mail As String, ByVal password As String) As String
-        Dim hashcode As String = Fever_RSS_Reader.functions.MD5(mail & ":" & password)
+        Dim hashcode As String = MD5(mail & ":" & password)
         Dim response As String
-        response = Fever_RSS_Reader.functions.WRequest(server & "/", "POST", "api&api_key=" & hashcode)
+        response = WRequest(server & "/", "POST", "api&api_key=" & hashcode)
         Dim jsondata As String = "[" & response & "]"
         Dim ret As String
         Try
@@ -86,7 +85,6 @@ Public Class functions
 
     Public Shared Function GetFeedXML(ByVal elementsIds As String, nodeItem As String) As XmlDocument
         Dim xmlBase As New XmlDocument
-        Dim xmlDetails As New XmlDocument
         'dates en timestamp
         Dim nb_hours_to_display As Long = Reader.delta_hours_recup * 3600
         Dim date_max As DateTime = DateTime.UtcNow
@@ -291,14 +289,12 @@ Public Class functions
         'Une fonction rapide pour convertir des timestamps UNIX vers .NET DateTime.
         'Unix timestamps sont la quantite de secondes ecoulées depuis le 1er janvier 1970 UTC minuit. Le resultat est converti en heure locale.
         Dim CurZoneBaseDatetime As New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)
-        Dim DT As DateTime = CurZoneBaseDatetime
-        Return DT.AddSeconds(UnixTimeStamp).ToLocalTime()
+        Return CurZoneBaseDatetime.AddSeconds(UnixTimeStamp).ToLocalTime()
     End Function
 
     Public Shared Function dateToTimestamp(ByVal dt As DateTime) As Long
         Dim reference As DateTime = New DateTime(1970, 1, 1)
-        Dim time As Double = (dt - reference).TotalSeconds
-        Return CLng(time)
+        Return CLng((dt - reference).TotalSeconds)
     End Function
 
     Public Shared Function TriAlpha(ByVal stringTab)

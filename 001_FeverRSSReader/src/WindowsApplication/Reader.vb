@@ -425,8 +425,7 @@ Public Class Reader
                         Exit Sub
                     Else
                         ' we get the full node according to the correct path
-                        Dim oFeedNode As New TreeNode
-                        oFeedNode = functions.TreeviewGetNodeByPath(TreeViewMenu, (TreeViewMenu.Nodes(1).Tag & "\" & feedGROUPNAME & "\" & tmpSubscriptionsFeedName))
+                        Dim oFeedNode As TreeNode = functions.TreeviewGetNodeByPath(TreeViewMenu, (TreeViewMenu.Nodes(1).Tag & "\" & feedGROUPNAME & "\" & tmpSubscriptionsFeedName))
                         oFeedNode.Parent.Tag = feedGROUPNAME
                         oFeedNode.Tag = tmpSubscriptionsFeedName
                         If i <= UBound(tmpSubscriptionsGroup) Then TreeViewMenu.Nodes(1).Nodes(TreeViewMenu.Nodes(1).Tag & "\" & tmpSubscriptionsGroup(i)).Tag = tmpSubscriptionsGroup(i)
@@ -659,8 +658,7 @@ Public Class Reader
                             Exit Sub
                         Else
                             ' we get the full node according to the correct path
-                            Dim oFeedNode As New TreeNode
-                            oFeedNode = functions.TreeviewGetNodeByPath(TreeViewMenu, TreeViewMenu.Nodes(1).Tag & "\" & subscriptionGROUPNAME & "\" & tmpSubscriptionsFeedName)
+                            Dim oFeedNode As TreeNode = functions.TreeviewGetNodeByPath(TreeViewMenu, TreeViewMenu.Nodes(1).Tag & "\" & subscriptionGROUPNAME & "\" & tmpSubscriptionsFeedName)
                             oFeedNode.Parent.Tag = subscriptionGROUPNAME
                             oFeedNode.Tag = tmpSubscriptionsFeedName
                             If i <= UBound(tmpSubscriptionsGroup) Then TreeViewMenu.Nodes(1).Nodes(TreeViewMenu.Nodes(1).Tag & "\" & tmpSubscriptionsGroup(i)).Tag = tmpSubscriptionsGroup(i)
@@ -678,16 +676,13 @@ Public Class Reader
         ' Get all counters
         Dim stringresult As String
         Dim xmlunread As New XmlDocument
-        Dim xmlread As New XmlDocument
         Dim xmlsaved As New XmlDocument
-        Dim readunread As New XmlDocument
         Dim docresult As New XmlDocument
         Dim unread_item_ids As String
         Dim saved_item_ids As String
         Dim count_saved_item_ids As String
 
         Dim xmlunread_temp As New XmlDocument
-        Dim xmlsaved_temp As New XmlDocument
         Dim xmlread_temp As New XmlDocument
 
         Dim readxmlroot As XmlElement
@@ -877,14 +872,11 @@ Public Class Reader
         'Update Item Status
         Try
             Dim xmlcurrent As XmlDocument
-            Dim xmlallempty As Integer ' index of the reading list in use: 2 = all items, 3 = saved items
             Dim resultcounter As String
             If TreeViewMenu.SelectedNode.Tag = TreeViewMenu.Nodes(0).Nodes(1).Tag Then
-                xmlallempty = 3
                 xmlcurrent = ArrReadingList(3).xml
                 resultcounter = ArrReadingList(2).nbunread
             Else
-                xmlallempty = 2
                 xmlcurrent = ArrReadingList(2).xml
                 resultcounter = ArrReadingList(2).nbunread
             End If
@@ -1458,7 +1450,7 @@ Public Class Reader
                 Dim listoflinkItems() As String
                 Dim iteminside As Integer
 
-                listoflinkItems = ArrHotLinksList(cntxml).item_ids.Split(CType(",", Char))
+                listoflinkItems = ArrHotLinksList(cntxml).item_ids.Split(","c)
 
                 If ArrHotLinksList(cntxml).is_local = "1" Then
                     iteminside = (UBound(listoflinkItems) - 1)
@@ -1670,10 +1662,8 @@ Public Class Reader
                 End If
             End If
             Dim outputstring As String
-            Dim articletitle As String
             Dim itemtag As String
             Dim cnthotlist, cntitems As Integer
-            articletitle = ""
             outputstring = ""
             If TreeViewMenu.SelectedNode.Tag = TreeViewMenu.Nodes(0).Nodes(2).Tag Then
                 '

@@ -146,7 +146,6 @@ Partial Public Class functions
     Public Shared Function GetFeedXML(ByVal elementsIds As String, ByVal nodeItem As String) As XmlDocument
 
         Dim xmlResponse As New XmlDocument
-        Dim xmlResponseLocal As New XmlDocument
 
         'Declare
         Dim xmlDeclaration As XmlDeclaration = xmlResponse.CreateXmlDeclaration("1.0", Nothing, Nothing)
@@ -464,7 +463,6 @@ Partial Public Class functions
                 If Not tn Is Nothing Then strPathKey = tn.FullPath + "\" + arrFolders(i)
                 tns = treeView.Nodes.Find(strPathKey, True)
                 If tns.Length <= 0 Then
-                    Dim tnA = New TreeNode(arrFolders(i))
                     If tn Is Nothing Then
                         tn = treeView.Nodes.Add(strPathKey, arrFolders(i))
                     Else
@@ -496,7 +494,6 @@ Partial Public Class functions
     ''' <param name="url">Url address</param>
     ''' <returns>True or False</returns>
     Shared Function UrlIsValid(ByVal url As String) As Boolean
-        Dim isAddrUrl As Boolean = False
         If url.ToLower.StartsWith("www.") Then
             url = "http://" & url
         End If
@@ -537,8 +534,7 @@ Partial Public Class functions
     Public Shared Function TimestampToDateTime(ByVal UnixTimeStamp As Long) As DateTime
 
         Dim unixStartTime As DateTime = New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)
-        Dim localDateTime As DateTime = unixStartTime.AddSeconds(UnixTimeStamp).ToLocalTime()
-        Return localDateTime
+        Return unixStartTime.AddSeconds(UnixTimeStamp).ToLocalTime()
 
     End Function
 
