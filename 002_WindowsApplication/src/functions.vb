@@ -32,7 +32,7 @@ Partial Public Class functions
             writer.WriteStartElement("user")
             writer.WriteElementString("email", mail)
             ' The password is protected for the current Windows user and Base64-encoded to fit in
-            ' XML. ReadStoredPassword in Login reverses this.
+            ' XML.
             writer.WriteElementString("password", Convert.ToBase64String(ProtectedData.Protect(Encoding.UTF8.GetBytes(password), Nothing, DataProtectionScope.CurrentUser)))
             writer.WriteEndElement()
             writer.WriteEndDocument()
