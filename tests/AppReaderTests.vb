@@ -1,9 +1,9 @@
-' The jobs of Fever RSS Reader, through its Login and Reader as the program joins them, against the stand-in server.
+' What a user does in Fever RSS Reader, through its Login and Reader as the program joins them, against the stand-in server.
 Imports Fever_RSS_Reader
 Imports XPTable.Models
 
 Public Class AppReaderTests
-    Inherits ReaderJobs
+    Inherits ReaderFixture
 
     Public Sub New()
         MyBase.New("ressources/reader-user.xml")

@@ -36,7 +36,7 @@ End Module
 
 ' A stand-in server on a copy of its data file for one test; at the end the forms are closed, the
 ' user file deleted, and no message box may have been shown but those a test asked for.
-Public MustInherit Class ReaderJobs
+Public MustInherit Class ReaderFixture
     Implements IDisposable
 
     Protected ReadOnly server As FeverServer.Server

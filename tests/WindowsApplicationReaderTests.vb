@@ -1,8 +1,8 @@
-' The jobs of WindowsApplication, through its Login and Reader as the program joins them, against the stand-in server.
+' What a user does in WindowsApplication, through its Login and Reader as the program joins them, against the stand-in server.
 Imports WindowsApplication
 
 Public Class WindowsApplicationReaderTests
-    Inherits ReaderJobs
+    Inherits ReaderFixture
 
     Private Shared ReadOnly UserFile As String = Environ("AppData") & "/WindowsApplication/reader-user.txt"
 
