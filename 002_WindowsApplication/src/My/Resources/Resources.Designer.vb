@@ -117,12 +117,6 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property _code_error_occured() As String
-            Get
-                Return ResourceManager.GetString("_code_error_occured", resourceCulture)
-            End Get
-        End Property
-
         Friend ReadOnly Property _code_error_retrieving_initial_database_items() As String
             Get
                 Return ResourceManager.GetString("_code_error_retrieving_initial_database_items", resourceCulture)
